@@ -57,7 +57,7 @@ Public Class CargaFicherosDelDirectorioCQSTask
     End Sub
     Public Sub New(paramDirectorioInicialDI As DirectoryInfo,
                    paramProgress As IProgress(Of PorcentajeRealizadoEventArgs),
-                   paramTokenCancelacion As Threading.CancellationToken)
+                   paramTokenCancelacion As System.Threading.CancellationToken)
         Call Me.New()
         Me.ValorEntradaDirectorioInicialDI = New DirectoryInfo(paramDirectorioInicialDI.FullName)
 

@@ -125,7 +125,7 @@ Public Class ColeccionObsevableParaCambioDeNombreValidationRule
     ''' This is the strongly typed overload. It keeps the result in ResultadoValidacion, returns
     ''' nothing, and runs with no progress reporting and no cancellation.
     ''' </summary>
-    Public Sub Validate(paramValue As ColeccionFicherosParaReemplazarNombreCO)
+    Public Overloads Sub Validate(paramValue As ColeccionFicherosParaReemplazarNombreCO)
         ResultadoValidacion = DoProcessing(paramValue, Nothing, Nothing)
     End Sub
 

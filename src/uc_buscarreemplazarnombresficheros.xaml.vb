@@ -699,8 +699,8 @@ Partial Public Class Uc_BuscarReemplazarNombresFicheros
     ''' Duplicate checking, copy and rename reuse the token from the last load or search, so after a
     ''' Cancel that token stays cancelled until one of those two methods runs again.
     ''' </summary>
-    Dim sourceCancellationToken As Threading.CancellationTokenSource = New Threading.CancellationTokenSource()
-    Public Property TokenCancelacion As Threading.CancellationToken = sourceCancellationToken.Token
+    Dim sourceCancellationToken As System.Threading.CancellationTokenSource = New System.Threading.CancellationTokenSource()
+    Public Property TokenCancelacion As System.Threading.CancellationToken = sourceCancellationToken.Token
 #End Region
 
     ''' <summary>
@@ -711,7 +711,7 @@ Partial Public Class Uc_BuscarReemplazarNombresFicheros
     Private Function AccionCargaFicheros() As ValidationResult
 
         ' generar nuevo objeto para el token de cancelacion por defecto
-        sourceCancellationToken = New Threading.CancellationTokenSource()
+        sourceCancellationToken = New System.Threading.CancellationTokenSource()
         TokenCancelacion = sourceCancellationToken.Token
 
 
@@ -774,7 +774,7 @@ Partial Public Class Uc_BuscarReemplazarNombresFicheros
         Dim resultado As New ValidationResult(False, "Proceso [Buscar Coincidencias] no ejecutado")
 
         ' generar nuevo objeto para el token de cancelacion por defecto
-        sourceCancellationToken = New Threading.CancellationTokenSource()
+        sourceCancellationToken = New System.Threading.CancellationTokenSource()
         TokenCancelacion = sourceCancellationToken.Token
 
 

@@ -84,7 +84,7 @@ Namespace Util.Menus
 
         Me._FechaCompilacion =
             String.Format(format:="Instalada: {0:0000}/{1:00}/{2:00} T {3:00}:{4:00} ",
-                          args:={_LastWriteTime.Year, _LastWriteTime.Month, _LastWriteTime.Day,
+                          {_LastWriteTime.Year, _LastWriteTime.Month, _LastWriteTime.Day,
                                  _LastWriteTime.Hour, _LastWriteTime.Minute})
 
         ' A FechaCompilacionAttribute on the entry assembly replaces the install text with
@@ -101,7 +101,7 @@ Namespace Util.Menus
 
                 Me._FechaCompilacion =
                         String.Format(format:="Compilada: {0:0000}/{1:00}/{2:00} T {3:00}:{4:00} ",
-                              args:={_LastWriteTime.Year, _LastWriteTime.Month, _LastWriteTime.Day,
+                              {_LastWriteTime.Year, _LastWriteTime.Month, _LastWriteTime.Day,
                                      _LastWriteTime.Hour, _LastWriteTime.Minute})
             End If
 
@@ -109,11 +109,11 @@ Namespace Util.Menus
 
         Me._VersionDosCifras =
             String.Format(format:="Versión: {0}.{1}",
-                          args:={version.Major, version.Minor})
+                          {version.Major, version.Minor})
 
         Me._VersionCuatroCifras =
             String.Format(format:="Versión: {0}.{1}.{2}.{3}",
-                          args:={version.Major, version.Minor, version.Build, version.MinorRevision})
+                          {version.Major, version.Minor, version.Build, version.MinorRevision})
 
 
     End Sub
@@ -126,7 +126,7 @@ Namespace Util.Menus
         Get
 
             Return String.Format(format:="{0} - {1} - {2}",
-                                 args:={TituloVentana, VersionDosCifras, FechaCompilacion})
+                                 {TituloVentana, VersionDosCifras, FechaCompilacion})
 
         End Get
     End Property
@@ -135,7 +135,7 @@ Namespace Util.Menus
         Get
 
             Return String.Format(format:="{0} - {1}",
-                                 args:={VersionDosCifras, FechaCompilacion})
+                                 {VersionDosCifras, FechaCompilacion})
 
         End Get
     End Property
