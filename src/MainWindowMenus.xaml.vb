@@ -456,7 +456,7 @@ Public Class MainWindowMenus
     Private Sub MenuMusicaKamakawiwo_Click(sender As Object, e As RoutedEventArgs)
         Try
             ' Any failure to start the page is caught and ignored, so the menu never raises.
-            System.Diagnostics.Process.Start("https://www.youtube.com/watch?v=V1bFr2SWP1I")
+            System.Diagnostics.Process.Start(New ProcessStartInfo("https://www.youtube.com/watch?v=V1bFr2SWP1I") With {.UseShellExecute = True})
         Catch miError As Exception
 
         End Try
@@ -464,7 +464,7 @@ Public Class MainWindowMenus
 
     Private Sub MenuMusicaEricClapton_Click(sender As Object, e As RoutedEventArgs)
         Try
-            System.Diagnostics.Process.Start("https://www.youtube.com/watch?v=zWI4-uLCosU")
+            System.Diagnostics.Process.Start(New ProcessStartInfo("https://www.youtube.com/watch?v=zWI4-uLCosU") With {.UseShellExecute = True})
         Catch miError As Exception
 
         End Try
@@ -472,7 +472,7 @@ Public Class MainWindowMenus
 
     Private Sub MenuMusicaCatStevensFatherAndSon_Click(sender As Object, e As RoutedEventArgs)
         Try
-            System.Diagnostics.Process.Start("https://www.youtube.com/watch?v=4vHyzGslkWM")
+            System.Diagnostics.Process.Start(New ProcessStartInfo("https://www.youtube.com/watch?v=4vHyzGslkWM") With {.UseShellExecute = True})
         Catch miError As Exception
 
         End Try
@@ -480,7 +480,7 @@ Public Class MainWindowMenus
 
     Private Sub MenuMusicaAdele_Click(sender As Object, e As RoutedEventArgs)
         Try
-            System.Diagnostics.Process.Start("https://www.youtube.com/watch?v=fh3gQsNXMQU")
+            System.Diagnostics.Process.Start(New ProcessStartInfo("https://www.youtube.com/watch?v=fh3gQsNXMQU") With {.UseShellExecute = True})
         Catch miError As Exception
 
         End Try

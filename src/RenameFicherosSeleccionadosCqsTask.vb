@@ -357,11 +357,14 @@ Public Class RenameFicherosSeleccionadosCqsTask
                 Me.Progress.Report(Me.ProcentajeEvent)
             End If
 
+            ' The result is published before the final status, which the screen polls for.
+            Me.ResultadoValidacion = ValidationResultADevolver
             Me.TaskStatus = TaskStatus.RanToCompletion
             Me.IsBusy = False
 
         Catch ex As Exception
             ' Ha habido un error que ha provocado una excepcion
+            Me.ResultadoValidacion = New ValidationResult(False, ex.Message)
             Me.TaskStatus = TaskStatus.Faulted
             Me.IsBusy = False
 

@@ -75,7 +75,7 @@ Partial Public Class WindowMensajeNoHayPermisosDeEscritura
 
     Private Sub Hyperlink_RequestNavigate(sender As Object, e As RequestNavigateEventArgs)
 
-        Process.Start(New ProcessStartInfo(e.Uri.AbsoluteUri))
+        Process.Start(New ProcessStartInfo(e.Uri.AbsoluteUri) With {.UseShellExecute = True})
 
     End Sub
 
