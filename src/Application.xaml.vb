@@ -179,8 +179,10 @@ Class Application
             'Esperar a que se cierre
             'y CERRAR APP
             VentanaNoHayPermisosDeEscritura()
-            ' Nothing is logged or shown in Notepad for this case, because Shutdown has already
-            ' been requested.
+            ' The exception is marked handled, so WPF does not rethrow it: Shutdown(8344) ends the
+            ' app with that code and Application_Exit writes its entry. Nothing else is logged or
+            ' shown in Notepad for this case.
+            e.Handled = True
             Return
         End If
 

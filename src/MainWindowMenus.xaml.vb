@@ -275,6 +275,10 @@ Public Class MainWindowMenus
     End Sub
 
     Private Sub MenuFicheroPrintCmd_Executed(sender As Object, e As Input.ExecutedRoutedEventArgs)
+        Dim dialogoImprimir As New PrintDialog()
+        If dialogoImprimir.ShowDialog() = True Then
+            dialogoImprimir.PrintVisual(Me.ControlPrincipal, Me.Title)
+        End If
         e.Handled = True
     End Sub
 

@@ -113,7 +113,13 @@ Public Class RenameFicherosSeleccionadosCqsTask
         ' no se vuelve a ejecutar.
         ' Y si viene desde un boton, tampoco deberia haber ejecutado el boton
         ' si no puedo ejecutar la funcion
-        If Me.CanExecute() = False Then Return
+        ' With an empty batch the task ends Faulted with the reason, so a caller waiting on
+        ' TaskStatus stops waiting.
+        If Me.CanExecute() = False Then
+            Me.ResultadoValidacion = New ValidationResult(False, "Proceso [RenameFicherosDirectorio] no ejecutado. la coleccion tiene valor NULL o EMPTY ")
+            Me.TaskStatus = TaskStatus.Faulted
+            Return
+        End If
 
         ' The outcome of the process is stored in ResultadoValidacion inside the Finally block of
         ' the rename method.

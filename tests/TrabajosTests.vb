@@ -157,6 +157,17 @@ Public Class TrabajosTests
             Assert.Contains("no se cambiaron de nombre", CStr(rename.ResultadoValidacion.ErrorContent))
         End Using
     End Sub
+
+    <Fact>
+    Public Sub Renombrar_UnLoteVacioTerminaFaultedConElMotivo()
+        Dim rename = RenameFicherosSeleccionadosCqsTask.CreateNew
+        rename.ValorEntradaColeccionFicherosParaReemplazarNombre = New ColeccionFicherosParaReemplazarNombreCO
+        rename.SeEscribeElLog = False
+        rename.ExecuteTrabajo()
+        Assert.Equal(TaskStatus.Faulted, rename.TaskStatus)
+        Assert.False(rename.ResultadoValidacion.IsValid)
+        Assert.Contains("EMPTY", CStr(rename.ResultadoValidacion.ErrorContent))
+    End Sub
 #End Region
 
 #Region "Log de las tareas"
