@@ -69,7 +69,7 @@ Class Application
             Dim auxTextoError As String
             Using traceMessage As New IO.StringWriter
                 traceMessage.WriteLine("Función AuxWriteSimpleLogLocalizarLLamador(paramRutaCompletaClaseLlamadora")
-                traceMessage.WriteLine("{0-30] - [{1}] ", "Valor Ruta Completa Clase Llamadora   ", paramRutaCompletaClaseLlamadora)
+                traceMessage.WriteLine("{0,-30} - [{1}] ", "Valor Ruta Completa Clase Llamadora   ", paramRutaCompletaClaseLlamadora)
                 traceMessage.WriteLine("---")
                 traceMessage.WriteLine("Función Auxiliar")
                 traceMessage.WriteLine("Extrae de la ruta completa el nombre de la clase que origina el mensaje log")

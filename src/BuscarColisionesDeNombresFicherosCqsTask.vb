@@ -27,7 +27,7 @@ Public Class BuscarColisionesDeNombresFicherosCqsTask
     Public Sub New(paramValorEntradaColeccionParaRenombrar As LayerAccesoDatos.ColeccionFicherosParaReemplazarNombreCO)
         Me.New()
         If paramValorEntradaColeccionParaRenombrar Is Nothing Then
-            ArgumentNullException.ThrowIfNull(NameOf(paramValorEntradaColeccionParaRenombrar))
+            ArgumentNullException.ThrowIfNull(paramValorEntradaColeccionParaRenombrar)
         End If
         Me.ValorEntradaColeccionParaRenombrar = paramValorEntradaColeccionParaRenombrar
     End Sub
@@ -136,7 +136,7 @@ Public Class BuscarColisionesDeNombresFicherosCqsTask
         Catch ex As Exception
             Me.TaskStatus = TaskStatus.Faulted
             MyBase.IsBusy = False
-            MyBase.ResultadoValidacion = New System.Windows.Controls.ValidationResult(False, ex.Message)
+            resultadoFinalParaElResultado = New System.Windows.Controls.ValidationResult(False, ex.Message)
         Finally
             ' The counter report has to be written before Close, which ends the log.
             Log.WriteEntry("/Eof - proceso")

@@ -85,9 +85,10 @@ Public Class CargaFicherosDelDirectorioCQSTask
         tarea.Wait()
     End Sub
     Public Sub RefreshTask()
-        ' On this exit no log is written and ResultadoValidacion keeps whatever it held before.
+        ' On this exit no log is written and ResultadoValidacion holds the reason from Validate.
         If Not Me.CanExecute Then
             ' Salida
+            Me.Validate()
             Me.TaskStatus = TaskStatus.Faulted
             Me.IsBusy = False
             Exit Sub
@@ -196,6 +197,8 @@ Public Class CargaFicherosDelDirectorioCQSTask
                     ' old contents.
                     Me._ValorSalidaColeccionObservableFicherosDelDirectorioFI = New System.Collections.ObjectModel.ObservableCollection(Of FileInfo)
                     For Each fichero As FileInfo In trabajo.ListaFicherosOfFileInfo
+                        ' This task's own log, written in the same folder, is not one of the found files.
+                        If Me.SeEscribeElLog AndAlso UtilDirectorios.Equals(fichero, myFicheroLog) Then Continue For
                         Me.ValorSalidaColeccionObservableFicherosDelDirectorioFI.Add(fichero)
                         Me.Log.WriteEntry(ImplementacionValidationResult.ComponerMensajeParaErrorContent(paramConNumerador:=True, paramCaption:=Nothing, paramContent:=fichero.FullName, paramNote:=Nothing, paramInfo:=Nothing))
                     Next

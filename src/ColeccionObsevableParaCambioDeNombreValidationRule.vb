@@ -12,8 +12,8 @@ Public Class ColeccionObsevableParaCambioDeNombreValidationRule
     Implements IDisposable
 
     ''' <summary>
-    ''' The counters live on the instance, not per call. DoProcessing reads the rejection total
-    ''' from here to decide the result.
+    ''' The counters live on the instance, and DoProcessing starts each run with new ones. It reads
+    ''' the rejection total from here to decide the result.
     ''' </summary>
     Private Property Contadores As DiccionarioContadores = DiccionarioContadores.CreateNew
 
@@ -138,7 +138,9 @@ Public Class ColeccionObsevableParaCambioDeNombreValidationRule
         '----
         ' Item de entrada que se clona
         Dim ListaFicherosClonado As ColeccionFicherosParaReemplazarNombreCO = New ColeccionFicherosParaReemplazarNombreCO(paramValue) ' Lista que se va a analizar y se modificará el campo [FicheroNuevoFI]
-        Dim listaMensajesError As List(Of String) = New List(Of String)
+        ' The parallel passes add from several threads at once, so the list takes concurrent adds
+        ' and keeps their order.
+        Dim listaMensajesError As New System.Collections.Concurrent.BlockingCollection(Of String)
         Dim todosLosTestPasadosConExito As Boolean = True
 
         ' An empty collection fails with code A0 before any counters or progress are touched.
@@ -153,13 +155,14 @@ Public Class ColeccionObsevableParaCambioDeNombreValidationRule
 
         Dim int_ValorTotalEstimado As Int32
         int_ValorTotalEstimado = ListaFicherosClonado.Count
-        ' The estimate is one unit per entry for the item pass plus n squared for each of the
-        ' three pairwise passes. For example, 10 entries give 10 + 100 + 100 + 100 = 310. This
-        ' becomes Valor100Por100, the 100% mark for progress.
-        int_ValorTotalEstimado = int_ValorTotalEstimado + (ListaFicherosClonado.Count * ListaFicherosClonado.Count)
-        int_ValorTotalEstimado = int_ValorTotalEstimado + (ListaFicherosClonado.Count * ListaFicherosClonado.Count)
-        int_ValorTotalEstimado = int_ValorTotalEstimado + (ListaFicherosClonado.Count * ListaFicherosClonado.Count)
+        ' The estimate is one unit per entry for the item pass plus one per entry for each of the
+        ' three pairwise passes, which advance once per outer entry. For example, 10 entries give
+        ' 10 + 10 + 10 + 10 = 40. This becomes Valor100Por100, the 100% mark for progress.
+        int_ValorTotalEstimado = int_ValorTotalEstimado + ListaFicherosClonado.Count
+        int_ValorTotalEstimado = int_ValorTotalEstimado + ListaFicherosClonado.Count
+        int_ValorTotalEstimado = int_ValorTotalEstimado + ListaFicherosClonado.Count
 
+        Contadores = DiccionarioContadores.CreateNew
         Contadores.AddOrUpdate("Validaciones. Total Calculado", int_ValorTotalEstimado)
 
         ' Ahora me dedico a rellenarlos:
@@ -316,7 +319,7 @@ Public Class ColeccionObsevableParaCambioDeNombreValidationRule
                                 listaMensajesError.Add(
                                     $"[C{Contadores.GetValorTotalRechazados():00}] PROBLEMA: En la lista de Ficheros (Viejos) hay nombres duplicados")
                                 listaMensajesError.Add(
-                                    $"[C{Contadores.GetValorTotalRechazados():00}] [{indiceUno.FicheroNuevoFI.FullName}]  DUPLICADO  [{indiceDos.FicheroNuevoFI.FullName}]")
+                                    $"[C{Contadores.GetValorTotalRechazados():00}] [{indiceUno.FicheroViejoFI.FullName}]  DUPLICADO  [{indiceDos.FicheroViejoFI.FullName}]")
 
                                 indiceUno.SemaforoPuedoCambiarElNombre = False
                                 indiceDos.SemaforoPuedoCambiarElNombre = False
@@ -362,7 +365,7 @@ Public Class ColeccionObsevableParaCambioDeNombreValidationRule
                                              listaMensajesError.Add(
                                                  $"[C{Contadores.GetValorTotalRechazados():00}] PROBLEMA: En la lista de Ficheros (Viejos) hay nombres duplicados")
                                              listaMensajesError.Add(
-                                                 $"[C{Contadores.GetValorTotalRechazados():00}] [{elementoIndice.FicheroNuevoFI.FullName}]  DUPLICADO  [{elementoIndiceDos.FicheroNuevoFI.FullName}]")
+                                                 $"[C{Contadores.GetValorTotalRechazados():00}] [{elementoIndice.FicheroViejoFI.FullName}]  DUPLICADO  [{elementoIndiceDos.FicheroViejoFI.FullName}]")
 
                                              elementoIndice.SemaforoPuedoCambiarElNombre = False
                                              elementoIndiceDos.SemaforoPuedoCambiarElNombre = False
@@ -515,11 +518,13 @@ Public Class ColeccionObsevableParaCambioDeNombreValidationRule
                         Dim indiceUno = ListaFicherosClonado(i)
 
                         For j As Integer = 0 To ListaFicherosClonado.Count - 1
+                            If i = j Then
+                                Continue For
+                            End If
                             Dim indiceDos = ListaFicherosClonado(j)
 
-                            ' This pass has no i = j skip, so an entry whose old name equals
-                            ' its own new name counts as a clash with itself. The pair is also
-                            ' tried in both directions, so one old name used as another
+                            ' Like the other passes, an entry is not compared with itself. The
+                            ' pair is tried in both directions, so one old name used as another
                             ' entry's new name adds 1 rejection from that side only.
                             If UtilFichero.Equals(indiceUno.FicheroViejoFI, indiceDos.FicheroNuevoFI) Then
                                 Contadores.SumarUnoTotalRechazados()
@@ -559,6 +564,9 @@ Public Class ColeccionObsevableParaCambioDeNombreValidationRule
                                      Dim elementoIndice As UnItemColeccionFicheros = ListaFicherosClonado(indiceUno)
 
                                      For indiceDos As Integer = 0 To ListaFicherosClonado.Count - 1
+                                         If indiceUno = indiceDos Then
+                                             Continue For
+                                         End If
                                          Dim elementoIndiceDos As UnItemColeccionFicheros = ListaFicherosClonado(indiceDos)
                                          If UtilFichero.Equals(elementoIndice.FicheroViejoFI, elementoIndiceDos.FicheroNuevoFI) Then
                                              Contadores.SumarUnoTotalRechazados()

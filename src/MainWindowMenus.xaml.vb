@@ -117,16 +117,10 @@ Public Class MainWindowMenus
                 elMensaje = sw.ToString
             End Using
 
-            ' The error is logged before the throw, so the record exists even if nothing handles
-            ' the rethrown exception.
+            ' The error is logged and the window opens with the defaults for whatever was not read.
             Using milogError As Dll_Infraestructura2024.Util.Log.ILogSencillo = New Dll_Infraestructura2024.Util.Log.LogAplicacion2020(System.Reflection.MethodBase.GetCurrentMethod().Module.Name)
                 milogError.WriteEntryError(elMensaje)
             End Using
-
-            ' The exception is rethrown wrapped, with the log text as its message. From
-            ' Initialized this stops the window from opening, and from Closing it propagates out
-            ' of Close.
-            Throw New InvalidOperationException(elMensaje, ex)
 
         End Try
     End Sub

@@ -121,9 +121,9 @@ Public Class RenameFicherosSeleccionadosCqsTask
             Return
         End If
 
-        ' The outcome of the process is stored in ResultadoValidacion inside the Finally block of
-        ' the rename method.
-        AccionRenameFicherosDirectorio()
+        ' The rename runs to its end before this returns, and its outcome is stored in
+        ' ResultadoValidacion inside the Finally block of the rename method.
+        Task.Run(Function() AccionRenameFicherosDirectorio()).GetAwaiter().GetResult()
 
     End Sub
 
@@ -353,7 +353,7 @@ Public Class RenameFicherosSeleccionadosCqsTask
             End If
 
 
-            Me.campoPorcentajeTareaRealizada += 1
+            Me.campoPorcentajeTareaRealizada = Me.campoPorcentajeValor100x100Trabajo
             If Me.Progress IsNot Nothing Then
                 Me.ProcentajeEvent.Valor100Por100 = Me.campoPorcentajeValor100x100Trabajo
                 Me.ProcentajeEvent.ValorParcial = Me.campoPorcentajeTareaRealizada

@@ -266,7 +266,7 @@ Public Class WindowAyudaAcercaDe
 
     Private Sub Window_MouseDown(sender As Object, e As Windows.Input.MouseButtonEventArgs)
         'Move Window around
-        Me.DragMove()
+        If e.ChangedButton = Windows.Input.MouseButton.Left Then Me.DragMove()
     End Sub
 
     ''' <summary>

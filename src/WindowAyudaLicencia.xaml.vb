@@ -289,9 +289,9 @@ Public Class WindowAyudaLicencia
     ' Evento que requiere que ponga uno en windows_MouseDown
     ' Para que permita arrastrar la ventana
     Private Sub Window_MouseDown(sender As Object, e As Input.MouseButtonEventArgs)
-        ' WindowStyle None leaves no title bar, so any mouse press that reaches the window starts
-        ' a drag. DragMove moves the window only while the left button is held.
-        Me.DragMove()
+        ' WindowStyle None leaves no title bar, so a left-button press that reaches the window
+        ' starts a drag. DragMove throws unless the left button is held.
+        If e.ChangedButton = Input.MouseButton.Left Then Me.DragMove()
 
     End Sub
 

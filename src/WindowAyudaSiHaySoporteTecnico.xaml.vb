@@ -347,7 +347,7 @@ Partial Public Class WindowAyudaSiHaySoporteTecnico
     Private Sub Window_MouseDown(sender As Object, e As Input.MouseButtonEventArgs)
         ' Para poder arrastrar la app, sin tener Window_Style="None"
         '  arrastra la app con el ratón desplazando pulsando el boton izq del ratón
-        DragMove()
+        If e.ChangedButton = Input.MouseButton.Left Then DragMove()
     End Sub
 
     ''' <summary>

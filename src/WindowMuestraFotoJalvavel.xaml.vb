@@ -249,8 +249,9 @@ Partial Public Class WindowMuestraFotoJalvavel
     End Sub
 
     Private Sub Window_MouseDown(sender As Object, e As System.Windows.Input.MouseButtonEventArgs)
-        ' DragMove drags the borderless window while the left button stays pressed.
-        Me.DragMove()
+        ' DragMove drags the borderless window while the left button stays pressed, and throws
+        ' for any other button.
+        If e.ChangedButton = System.Windows.Input.MouseButton.Left Then Me.DragMove()
         e.Handled = True
     End Sub
 

@@ -35,6 +35,29 @@ Public Class ReglasTests
             pareja.FicheroNuevoFI = carpeta.Fichero("b.jpg")
             Assert.False(pareja.Validate().IsValid)
             Assert.False(pareja.SemaforoPuedoCambiarElNombre)
+
+            ' Sólo cambian las mayúsculas: es el mismo fichero.
+            Dim mismoFichero = UnItemColeccionFicheros.Create(carpeta.Fichero("a.jpg"), carpeta.Fichero("A.jpg"))
+            Dim resultado = mismoFichero.Validate()
+            Assert.False(resultado.IsValid)
+            Assert.Contains("SON IGUALES", CStr(resultado.ErrorContent))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ReglaColeccion_OtraValidacionNoArrastraLosRechazosDeLaAnterior()
+        Using carpeta As New CarpetaTemporal("a.jpg", "b.jpg")
+            Dim conChoque As New ColeccionFicherosParaReemplazarNombreCO
+            conChoque.Add(UnItemColeccionFicheros.Create(carpeta.Fichero("a.jpg"), carpeta.Fichero("c.jpg")))
+            conChoque.Add(UnItemColeccionFicheros.Create(carpeta.Fichero("b.jpg"), carpeta.Fichero("c.jpg")))
+            Dim limpia As New ColeccionFicherosParaReemplazarNombreCO
+            limpia.Add(UnItemColeccionFicheros.Create(carpeta.Fichero("a.jpg"), carpeta.Fichero("d.jpg")))
+
+            Using regla = H_FotosFicherosRulesRenameRegEx2024.ColeccionObsevableParaCambioDeNombreValidationRule.CreateNew()
+                Assert.False(regla.Validate(conChoque, Nothing).IsValid)
+                Dim resultado = regla.Validate(limpia, Nothing)
+                Assert.True(resultado.IsValid, CStr(resultado.ErrorContent))
+            End Using
         End Using
     End Sub
 
@@ -47,6 +70,9 @@ Public Class ReglasTests
 
         Using version As New GetVersionInfo("Titulo")
             Assert.Matches("^Versión: \d+\.\d+$", version.VersionDosCifras)
+            ' La versión, como el nombre y la fecha, es la del programa que arranca.
+            Dim versionEntrada = Reflection.Assembly.GetEntryAssembly().GetName().Version
+            Assert.Equal($"Versión: {versionEntrada.Major}.{versionEntrada.Minor}", version.VersionDosCifras)
             Assert.Matches("^(Instalada|Compilada): \d{4}/\d{2}/\d{2} T \d{2}:\d{2} $", version.FechaCompilacion)
             Assert.Equal($"Titulo - {version.VersionDosCifras} - {version.FechaCompilacion}", version.GetNombreVersionFechaCompilacion)
         End Using

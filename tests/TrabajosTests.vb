@@ -110,6 +110,22 @@ Public Class TrabajosTests
     End Sub
 
     <Fact>
+    Public Sub Colisiones_MasDeVeinteParejasConElMismoNombreNuevo_ListanTodosLosDuplicados()
+        Dim nombres = Enumerable.Range(1, 200).Select(Function(i) $"f{i:000}.jpg").ToArray()
+        Using carpeta As New CarpetaTemporal(nombres)
+            Dim coleccion As New ColeccionFicherosParaReemplazarNombreCO
+            For Each nombre In nombres
+                coleccion.Add(Pareja(carpeta, nombre, "igual.jpg"))
+            Next
+            Dim colisiones = ComprobarColisiones(coleccion)
+            Assert.False(colisiones.ResultadoValidacion.IsValid)
+            ' Cada pareja ordenada (200 x 199) deja su línea DUPLICADO, sin perder ninguna entre hilos.
+            Dim informe = CStr(colisiones.ResultadoValidacion.ErrorContent)
+            Assert.Equal(200 * 199, informe.Split(Environment.NewLine).Count(Function(l) l.Contains("DUPLICADO")))
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub Colisiones_UnNombreNuevoQueYaExisteEnElDisco_EsInvalido()
         Using carpeta As New CarpetaTemporal("a.jpg", "ya-existe.jpg")
             Dim coleccion As New ColeccionFicherosParaReemplazarNombreCO
@@ -141,12 +157,8 @@ Public Class TrabajosTests
             Dim rename = RenameFicherosSeleccionadosCqsTask.CreateNew
             rename.ValorEntradaColeccionFicherosParaReemplazarNombre = coleccion
             rename.SeEscribeElLog = False
+            ' ExecuteTrabajo vuelve con el trabajo acabado: el resultado se lee sin esperar.
             rename.ExecuteTrabajo()
-            ' Como la pantalla: se espera a un estado final de TaskStatus.
-            Dim limite = DateTime.Now.AddSeconds(30)
-            Do Until rename.TaskStatus = TaskStatus.RanToCompletion OrElse rename.TaskStatus = TaskStatus.Faulted OrElse DateTime.Now > limite
-                Threading.Thread.Sleep(10)
-            Loop
 
             Assert.Equal(TaskStatus.RanToCompletion, rename.TaskStatus)
             Assert.True(carpeta.Fichero("a-nuevo.jpg").Exists)
@@ -177,8 +189,10 @@ Public Class TrabajosTests
         Using carpeta As New CarpetaTemporal("a.jpg")
             CargarCarpeta(carpeta, paramSeEscribeElLog:=False)
             Assert.False(carpeta.Fichero(informe).Exists)
-            CargarCarpeta(carpeta, paramSeEscribeElLog:=True)
+            Dim carga = CargarCarpeta(carpeta, paramSeEscribeElLog:=True)
             Assert.True(carpeta.Fichero(informe).Exists)
+            ' El informe propio de la carga no aparece entre los ficheros encontrados.
+            Assert.Equal("a.jpg", Assert.Single(carga.ValorSalidaColeccionObservableFicherosDelDirectorioFI).Name)
         End Using
     End Sub
 #End Region

@@ -111,8 +111,8 @@ Namespace LayerAccesoDatos
         ''' <remarks>Procedimiento heredado del COSTRUCTOR PRINCIPAL de esta clase</remarks>
         Public Sub New(ByVal paramFicheroOriginalViejoFI As FileInfo, ByVal paramFicheroGeneradoNuevoFI As FileInfo)
             MyClass.New()
-            ArgumentNullException.ThrowIfNull(NameOf(paramFicheroOriginalViejoFI))
-            ArgumentNullException.ThrowIfNull(NameOf(paramFicheroGeneradoNuevoFI))
+            ArgumentNullException.ThrowIfNull(paramFicheroOriginalViejoFI)
+            ArgumentNullException.ThrowIfNull(paramFicheroGeneradoNuevoFI)
             Me.FicheroViejoFI = paramFicheroOriginalViejoFI
             Me.FicheroNuevoFI = paramFicheroGeneradoNuevoFI
         End Sub

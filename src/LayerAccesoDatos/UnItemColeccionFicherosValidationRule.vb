@@ -134,7 +134,7 @@ Friend Class UnItemColeccionFicherosValidationRule
                         sw.WriteLine("Problemas de conversión")
                         sw.WriteLine("ERROR - Regla de negocio, El objeto a validar Debe ser sel tipo [UnItemColeccionFicheros]")
                         sw.WriteLine("En teoría... el objeto [paramValue] debe contener (en realidad) un objeto [UnItemColeccionFicheros]")
-                        sw.WriteLine("Pero contiene un objeto del tipo : {0}", ParFILI.GetType)
+                        sw.WriteLine("Pero contiene un objeto del tipo : {0}", paramValue.GetType)
                         sw.WriteLine("Problema: {0}", ex.Message)
 
                         sw.Flush()
@@ -200,7 +200,7 @@ Friend Class UnItemColeccionFicherosValidationRule
                                                     End If
 
                                                     'Objetos iguales o no
-                                                    If ResultadoValidacion.IsValid Then
+                                                    If ListaErrores.Count = 0 Then
                                                         'Comprueba que no son los mismos ficheros.. 
                                                         If Dll_Infraestructura2024.Util.NomFic.UtilFichero.Equals(ParFILI.FicheroViejoFI, ParFILI.FicheroNuevoFI) Then
                                                             ListaErrores.Add(String.Format("{0} -- {1}",
@@ -210,7 +210,7 @@ Friend Class UnItemColeccionFicherosValidationRule
                                                     End If
 
                                                     'Objetos tipo target igual
-                                                    If ResultadoValidacion.IsValid Then
+                                                    If ListaErrores.Count = 0 Then
                                                         'Comprueba que no son los mismos ficheros.. 
                                                         If Dll_Infraestructura2024.Util.Directorios.UtilDirectorios.Equals(ParFILI.FicheroViejoFI, ParFILI.FicheroNuevoFI) Then
                                                             ListaErrores.Add(String.Format("{0} -- {1}",

@@ -64,7 +64,7 @@ Namespace Util.Menus
 
         Me._NombreEnsamblado = System.IO.Path.GetFileNameWithoutExtension(path:=_InfoFromAssembly.Name)
 
-        Dim version As Version = Reflection.Assembly.GetExecutingAssembly.GetName.Version
+        Dim version As Version = MyAssembly.GetName.Version
 
         ' An empty or whitespace title falls back to the assembly file name without extension.
         If String.IsNullOrWhiteSpace(tituloVentana) Then
