@@ -165,7 +165,7 @@ Partial Public Class WindowAyudaContenidos
 
             'Escribir excepcion
             Using log As New LogAplicacion2020(Reflection.MethodBase.GetCurrentMethod().Module.Name)
-                log.WriteEntryError(stexception, "D:\NET\Definitivos2024\H_Fotos\H_FotosFicherosRulesRenameRegEx2024\03_Vistas_Layer\0391_MenuAyudaAzul_ParaCopiarseEnGUI2024\039120_Dialogos\WindowAyudaContenidos.xaml.vb")
+                log.WriteEntryError(stexception)
             End Using
 
             ' The error is rethrown after logging. Because this runs during Initialized, a
@@ -278,7 +278,7 @@ Partial Public Class WindowAyudaContenidos
 
             'Escribir excepcion
             Using log As New LogAplicacion2020(Reflection.MethodBase.GetCurrentMethod().Module.Name)
-                log.WriteEntryError(stexception, "D:\NET\Definitivos2024\H_Fotos\H_FotosFicherosRulesRenameRegEx2024\03_Vistas_Layer\0391_MenuAyudaAzul_ParaCopiarseEnGUI2024\039120_Dialogos\WindowAyudaContenidos.xaml.vb")
+                log.WriteEntryError(stexception)
             End Using
 
             ' The error is rethrown after logging, so a write failure surfaces through the

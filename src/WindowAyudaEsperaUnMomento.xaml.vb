@@ -128,7 +128,7 @@ Partial Public Class WindowAyudaEsperaUnMomento
 			End Using
 
 			Using Log As LogAplicacion2020 = New LogAplicacion2020(MethodBase.GetCurrentMethod().Module.Name)
-				Log.WriteEntryError(LogErrores, "D:\NET\Definitivos2024\H_Fotos\H_FotosFicherosRulesRenameRegEx2024\03_Vistas_Layer\0391_MenuAyudaAzul_ParaCopiarseEnGUI2024\039120_Dialogos\WindowAyudaEsperaUnMomento.xaml.vb")
+				Log.WriteEntryError(LogErrores)
 			End Using
 
 			' The error is logged and then rethrown, so a failing settings file stops the window
@@ -225,7 +225,7 @@ Partial Public Class WindowAyudaEsperaUnMomento
 			End Using
 
 			Using Log As LogAplicacion2020 = New LogAplicacion2020(MethodBase.GetCurrentMethod().Module.Name)
-				Log.WriteEntryError(LogErrores, "D:\NET\Definitivos2024\H_Fotos\H_FotosFicherosRulesRenameRegEx2024\03_Vistas_Layer\0391_MenuAyudaAzul_ParaCopiarseEnGUI2024\039120_Dialogos\WindowAyudaEsperaUnMomento.xaml.vb")
+				Log.WriteEntryError(LogErrores)
 			End Using
 
 			Throw New InvalidOperationException(LogErrores, ex)

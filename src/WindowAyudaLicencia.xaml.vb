@@ -156,7 +156,7 @@ Public Class WindowAyudaLicencia
             End Using
 
             Using _log As New LogAplicacion2020(System.Reflection.MethodBase.GetCurrentMethod.Module.Name)
-                _log.WriteEntryError(salida, "D:\NET\Definitivos2024\H_Fotos\H_FotosFicherosRulesRenameRegEx2024\03_Vistas_Layer\0391_MenuAyudaAzul_ParaCopiarseEnGUI2024\039120_Dialogos\WindowAyudaLicencia.xaml.vb")
+                _log.WriteEntryError(salida)
             End Using
             ' The logged text becomes the message, and the original exception is kept as
             ' InnerException. A read failure therefore stops the window from opening.
@@ -259,7 +259,7 @@ Public Class WindowAyudaLicencia
             End Using
 
             Using _log As New LogAplicacion2020(System.Reflection.MethodBase.GetCurrentMethod.Module.Name)
-                _log.WriteEntryError(salida, "D:\NET\Definitivos2024\H_Fotos\H_FotosFicherosRulesRenameRegEx2024\03_Vistas_Layer\0391_MenuAyudaAzul_ParaCopiarseEnGUI2024\039120_Dialogos\WindowAyudaLicencia.xaml.vb")
+                _log.WriteEntryError(salida)
             End Using
             Throw New InvalidOperationException(salida, ex)
         End Try
@@ -397,7 +397,7 @@ Public Class WindowAyudaLicencia
                 ' dialog stays open.
                 If Not _myCommand.ResultadoOperacion.IsValid Then
                     Using _log As New LogAplicacion2020(System.Reflection.MethodBase.GetCurrentMethod.Module.Name)
-                        _log.WriteEntryError(_myCommand.ResultadoOperacion.ErrorContent.ToString, "D:\NET\Definitivos2024\H_Fotos\H_FotosFicherosRulesRenameRegEx2024\03_Vistas_Layer\0391_MenuAyudaAzul_ParaCopiarseEnGUI2024\039120_Dialogos\WindowAyudaLicencia.xaml.vb")
+                        _log.WriteEntryError(_myCommand.ResultadoOperacion.ErrorContent.ToString)
                     End Using
                 End If
             End Using

@@ -180,7 +180,7 @@ Partial Public Class WindowAyudaNoHaySoporteTecnico
                 Dim mensaje As String = sWriter.ToString()
 
                 Using LogAplicacion As LogAplicacion2020 = New LogAplicacion2020(MethodBase.GetCurrentMethod().Module.Name)
-                    LogAplicacion.WriteEntryError(mensaje, "D:\NET\Definitivos2024\H_Fotos\H_FotosFicherosRulesRenameRegEx2024\03_Vistas_Layer\0391_MenuAyudaAzul_ParaCopiarseEnGUI2024\039120_Dialogos\WindowAyudaNoHaySoporteTecnico.xaml.vb")
+                    LogAplicacion.WriteEntryError(mensaje)
                 End Using
 
                 ' mensaje was copied out of the writer before this Throw, so disposing the writer
@@ -291,7 +291,7 @@ Partial Public Class WindowAyudaNoHaySoporteTecnico
                 Dim mensaje As String = sWriter.ToString()
 
                 Using LogAplicacion As LogAplicacion2020 = New LogAplicacion2020(MethodBase.GetCurrentMethod().Module.Name)
-                    LogAplicacion.WriteEntryError(mensaje, "D:\NET\Definitivos2024\H_Fotos\H_FotosFicherosRulesRenameRegEx2024\03_Vistas_Layer\0391_MenuAyudaAzul_ParaCopiarseEnGUI2024\039120_Dialogos\WindowAyudaNoHaySoporteTecnico.xaml.vb")
+                    LogAplicacion.WriteEntryError(mensaje)
                 End Using
 
                 ' As in the read, the exception leaves the Closing handler after being logged.
