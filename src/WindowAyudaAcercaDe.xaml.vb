@@ -97,9 +97,9 @@ Public Class WindowAyudaAcercaDe
 
                 Me.Topmost = iniFile.GetBoolean(seccion, CADENA_WIN_TOP_MOST, False)
                 'Repintado de la ventana en 1º lugar dentro del Zorder
-                Me.WindowState = CType(iniFile.GetInt32(seccion, CADENA_WIN_WINDOW_STATE, CInt(Windows.WindowState.Normal)), Windows.WindowState)
+                Me.WindowState = CType(iniFile.GetInt32(seccion, CADENA_WIN_WINDOW_STATE, Windows.WindowState.Normal), Windows.WindowState)
                 'Visibilidad de la ventana
-                Me.Visibility = CType(CByte(iniFile.GetInt32(seccion, CADENA_WIN_WINDOW_VISIBILITY, CInt(Windows.Visibility.Visible))), Windows.Visibility)
+                Me.Visibility = CType(iniFile.GetInt32(seccion, CADENA_WIN_WINDOW_VISIBILITY, Windows.Visibility.Visible), Windows.Visibility)
             End Using
 
         Catch ex As Exception
@@ -287,7 +287,7 @@ Public Class WindowAyudaAcercaDe
             ' Nuevo 2024 lo confirmamos
             If IO.File.Exists(ObjetoAcceso.ValorSalidaNombreCompletoFicheroString) Then
                 'Mostrar la imagen del NET correcta
-                ImageYoElProgramadorCarnet.Source = CType(Dll_Infraestructura2024.Util.Converter.FileInfoToBitmapImageConverter.ConvertFileInfoToBitmapImage(ObjetoAcceso.ValorSalidaNombreCompletoFicheroString), Windows.Media.ImageSource)
+                ImageYoElProgramadorCarnet.Source = Dll_Infraestructura2024.Util.Converter.FileInfoToBitmapImageConverter.ConvertFileInfoToBitmapImage(ObjetoAcceso.ValorSalidaNombreCompletoFicheroString)
             End If
 
 

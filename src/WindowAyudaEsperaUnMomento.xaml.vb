@@ -78,19 +78,19 @@ Partial Public Class WindowAyudaEsperaUnMomento
 
 				' A stored Left of zero or less skips the position entirely, so a window saved at
 				' x = 0 keeps its startup location.
-				If Fichero_INI.GetDouble(MiNombreSeccion, CADENA_WIN_LEFT, CDbl(VALOR_WIN_LEFT)) > 0 Then
+				If Fichero_INI.GetDouble(MiNombreSeccion, CADENA_WIN_LEFT, VALOR_WIN_LEFT) > 0 Then
 					' The XAML sets WindowStartupLocation to CenterScreen, so as long as it does,
 					' the saved Left and Top are never applied and the window always opens
 					' centred.
 					If Not Me.WindowStartupLocation = System.Windows.WindowStartupLocation.CenterScreen Then
-						Me.Left = Fichero_INI.GetDouble(MiNombreSeccion, CADENA_WIN_LEFT, CDbl(VALOR_WIN_LEFT))
-						Me.Top = Fichero_INI.GetDouble(MiNombreSeccion, CADENA_WIN_TOP, CDbl(VALOR_WIN_TOP))
+						Me.Left = Fichero_INI.GetDouble(MiNombreSeccion, CADENA_WIN_LEFT, VALOR_WIN_LEFT)
+						Me.Top = Fichero_INI.GetDouble(MiNombreSeccion, CADENA_WIN_TOP, VALOR_WIN_TOP)
 					End If
 
 				End If
 
-				Me.Width = Fichero_INI.GetDouble(MiNombreSeccion, CADENA_WIN_WIDTH, CDbl(VALOR_WIN_WIDTH))
-				Me.Height = Fichero_INI.GetDouble(MiNombreSeccion, CADENA_WIN_HEIGHT, CDbl(VALOR_WIN_HEIGHT))
+				Me.Width = Fichero_INI.GetDouble(MiNombreSeccion, CADENA_WIN_WIDTH, VALOR_WIN_WIDTH)
+				Me.Height = Fichero_INI.GetDouble(MiNombreSeccion, CADENA_WIN_HEIGHT, VALOR_WIN_HEIGHT)
 				Me.Topmost = Fichero_INI.GetBoolean(MiNombreSeccion, CADENA_WIN_TOP_MOST, False)
 				' Nothing as an Int32 default is 0, which maps to WindowState.Normal here and to
 				' Visibility.Visible on the next line.

@@ -166,10 +166,10 @@ Partial Public Class WindowAyudaNoHaySoporteTecnico
                 If ex Is Nothing Then
                     sWriter.WriteLine("Problema, el valor de la excepción recibida es Null")
                 Else
-                    If ex.[GetType]() Is Nothing Then
+                    If ex.GetType() Is Nothing Then
                         sWriter.WriteLine("Problema, el valor de la excepción [ex.GetType] recibida es Null")
                     Else
-                        sWriter.WriteLine("GetType: [{0}]", ex.[GetType]().ToString())
+                        sWriter.WriteLine("GetType: [{0}]", ex.GetType().ToString())
                     End If
 
                     sWriter.WriteLine("Message: [{0}]", ex.Message)
@@ -277,10 +277,10 @@ Partial Public Class WindowAyudaNoHaySoporteTecnico
                 If ex Is Nothing Then
                     sWriter.WriteLine("Problema, el valor de la excepción recibida es Null")
                 Else
-                    If ex.[GetType]() Is Nothing Then
+                    If ex.GetType() Is Nothing Then
                         sWriter.WriteLine("Problema, el valor de la excepción [ex.GetType] recibida es Null")
                     Else
-                        sWriter.WriteLine("GetType: [{0}]", ex.[GetType]().ToString())
+                        sWriter.WriteLine("GetType: [{0}]", ex.GetType().ToString())
                     End If
 
                     sWriter.WriteLine("Message: [{0}]", ex.Message)

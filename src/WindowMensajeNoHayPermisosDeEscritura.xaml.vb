@@ -40,7 +40,7 @@ Partial Public Class WindowMensajeNoHayPermisosDeEscritura
         Try
             ' A sender that is not a Hyperlink throws here. That and any start failure fall into
             ' the empty Catch, so the click shows nothing.
-            Dim hyperlink As Hyperlink = CType((sender), Hyperlink)
+            Dim hyperlink As Hyperlink = CType(sender, Hyperlink)
 
             If hyperlink IsNot Nothing Then
                 ' Aquí, validamos la URL antes de navegar

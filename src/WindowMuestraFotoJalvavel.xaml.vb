@@ -76,10 +76,9 @@ Partial Public Class WindowMuestraFotoJalvavel
 
                 Topmost = file.GetBoolean(nombreClase, CADENA_WIN_TOP_MOST, False)
                 ' The state is stored as its integer value: Normal 0, Minimized 1, Maximized 2.
-                WindowState = CType(file.GetInt32(nombreClase, CADENA_WIN_WINDOW_STATE, CInt(WindowState.Normal)), WindowState)
+                WindowState = CType(file.GetInt32(nombreClase, CADENA_WIN_WINDOW_STATE, WindowState.Normal), WindowState)
 
-                'https://stackoverflow.com/questions/2226758/enum-with-int-nullable-type
-                Visibility = CType(CType(file.GetInt32(nombreClase, CADENA_WIN_WINDOW_VISIBILITY, CInt(Visibility.Visible)), Byte?), Visibility)
+                Visibility = CType(file.GetInt32(nombreClase, CADENA_WIN_WINDOW_VISIBILITY, Visibility.Visible), Visibility)
             End Using
         Catch ex As Exception
 
