@@ -15,8 +15,8 @@ Public Class MainWindowMenus
     Private Const CADENA_SE_ESCRIBEN_FICHEROS_LOG As String = "SeEscribenFicherosLog"
 
     ''' <summary>
-    ''' These fallbacks are used when RestoreBounds is empty. They match the defaults passed to the
-    ''' GetDouble reads.
+    ''' These are the defaults of the GetDouble reads, and the fallbacks used when RestoreBounds is
+    ''' empty.
     ''' </summary>
     Private Const VALOR_WIN_LEFT As Integer = 20
     Private Const VALOR_WIN_TOP As Integer = 20
@@ -53,17 +53,17 @@ Public Class MainWindowMenus
             Using miIni As Dll_Infraestructura2024.Util.Ini.IIniFile = New Dll_Infraestructura2024.Util.Ini.IniFileXml(elem)
                 ' Position is restored only when the stored Left is above zero; a window saved at
                 ' x ≤ 0 opens at its startup location instead.
-                If miIni.GetDouble(s, CADENA_WIN_LEFT, 20) > 0 Then
+                If miIni.GetDouble(s, CADENA_WIN_LEFT, VALOR_WIN_LEFT) > 0 Then
                     ' The XAML sets WindowStartupLocation to CenterScreen, so saved Left and Top
                     ' are applied only if that attribute is changed.
                     If Me.WindowStartupLocation <> Windows.WindowStartupLocation.CenterScreen Then
-                        Me.Left = miIni.GetDouble(s, CADENA_WIN_LEFT, 20)
-                        Me.Top = miIni.GetDouble(s, CADENA_WIN_TOP, 20)
+                        Me.Left = miIni.GetDouble(s, CADENA_WIN_LEFT, VALOR_WIN_LEFT)
+                        Me.Top = miIni.GetDouble(s, CADENA_WIN_TOP, VALOR_WIN_TOP)
                     End If
                 End If
 
-                Me.Width = miIni.GetDouble(s, CADENA_WIN_WIDTH, 770)
-                Me.Height = miIni.GetDouble(s, CADENA_WIN_HEIGHT, 750)
+                Me.Width = miIni.GetDouble(s, CADENA_WIN_WIDTH, VALOR_WIN_WIDTH)
+                Me.Height = miIni.GetDouble(s, CADENA_WIN_HEIGHT, VALOR_WIN_HEIGHT)
                 Me.Topmost = miIni.GetBoolean(s, CADENA_WIN_TOP_MOST, False)
 
                 ' Setting IsChecked to True raises MenuHerramientasGenerarLog_Checked, which
@@ -78,9 +78,9 @@ Public Class MainWindowMenus
 
                 ' The state is read as an integer and cast back; a missing key gives 0, which is
                 ' WindowState.Normal, and a window saved minimized reopens minimized.
-                Me.WindowState = CType(miIni.GetInt32(s, CADENA_WIN_WINDOW_STATE, 0), System.Windows.WindowState)
+                Me.WindowState = CType(miIni.GetInt32(s, CADENA_WIN_WINDOW_STATE, System.Windows.WindowState.Normal), System.Windows.WindowState)
                 ' A missing key gives 0, which is Visibility.Visible.
-                Me.Visibility = CType(miIni.GetInt32(s, CADENA_WIN_WINDOW_VISIBILITY, 0), System.Windows.Visibility)
+                Me.Visibility = CType(miIni.GetInt32(s, CADENA_WIN_WINDOW_VISIBILITY, System.Windows.Visibility.Visible), System.Windows.Visibility)
             End Using
 
         Catch ex As Exception

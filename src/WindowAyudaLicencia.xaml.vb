@@ -188,28 +188,26 @@ Public Class WindowAyudaLicencia
                     ' mantenemos los antiguos.
                     If Double.IsPositiveInfinity(Me.RestoreBounds.Left) OrElse
                     Double.IsNegativeInfinity(Me.RestoreBounds.Left) Then
-                        ' The fallbacks 20, 20, 460 and 460 repeat the VALOR_WIN_ constants and
-                        ' must be changed together with them.
-                        GestorIni.WriteValue(nombreSeccion, CADENA_WIN_LEFT, 20)
+                        GestorIni.WriteValue(nombreSeccion, CADENA_WIN_LEFT, VALOR_WIN_LEFT)
                     Else
                         GestorIni.WriteValue(nombreSeccion, CADENA_WIN_LEFT, Me.RestoreBounds.Left)
                     End If
 
                     If Double.IsPositiveInfinity(Me.RestoreBounds.Top) OrElse
                     Double.IsNegativeInfinity(Me.RestoreBounds.Top) Then
-                        GestorIni.WriteValue(nombreSeccion, CADENA_WIN_TOP, 20)
+                        GestorIni.WriteValue(nombreSeccion, CADENA_WIN_TOP, VALOR_WIN_TOP)
                     Else
                         GestorIni.WriteValue(nombreSeccion, CADENA_WIN_TOP, Me.RestoreBounds.Top)
                     End If
                     If Double.IsPositiveInfinity(Me.RestoreBounds.Width) OrElse
                     Double.IsNegativeInfinity(Me.RestoreBounds.Width) Then
-                        GestorIni.WriteValue(nombreSeccion, CADENA_WIN_WIDTH, 460)
+                        GestorIni.WriteValue(nombreSeccion, CADENA_WIN_WIDTH, VALOR_WIN_WIDTH)
                     Else
                         GestorIni.WriteValue(nombreSeccion, CADENA_WIN_WIDTH, Me.RestoreBounds.Width)
                     End If
                     If Double.IsPositiveInfinity(Me.RestoreBounds.Height) OrElse
                     Double.IsNegativeInfinity(Me.RestoreBounds.Height) Then
-                        GestorIni.WriteValue(nombreSeccion, CADENA_WIN_HEIGHT, 460)
+                        GestorIni.WriteValue(nombreSeccion, CADENA_WIN_HEIGHT, VALOR_WIN_HEIGHT)
                     Else
                         GestorIni.WriteValue(nombreSeccion, CADENA_WIN_HEIGHT, Me.RestoreBounds.Height)
                     End If
