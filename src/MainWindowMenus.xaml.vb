@@ -47,28 +47,28 @@ Public Class MainWindowMenus
         Try
             ' The INI file is named after the module without extension and the section after the
             ' class, so renaming either one starts from the defaults.
-            Dim elem As String = Path.GetFileNameWithoutExtension(System.Reflection.MethodBase.GetCurrentMethod().Module.Name)
-            Dim s As String = System.Reflection.MethodBase.GetCurrentMethod().DeclaringType.Name
+            Dim nombreFicheroSinExtension As String = Path.GetFileNameWithoutExtension(System.Reflection.MethodBase.GetCurrentMethod().Module.Name)
+            Dim nombreSeccion As String = System.Reflection.MethodBase.GetCurrentMethod().DeclaringType.Name
 
-            Using miIni As Dll_Infraestructura2024.Util.Ini.IIniFile = New Dll_Infraestructura2024.Util.Ini.IniFileXml(elem)
+            Using miIni As Dll_Infraestructura2024.Util.Ini.IIniFile = New Dll_Infraestructura2024.Util.Ini.IniFileXml(nombreFicheroSinExtension)
                 ' Position is restored only when the stored Left is above zero; a window saved at
                 ' x ≤ 0 opens at its startup location instead.
-                If miIni.GetDouble(s, CADENA_WIN_LEFT, VALOR_WIN_LEFT) > 0 Then
+                If miIni.GetDouble(nombreSeccion, CADENA_WIN_LEFT, VALOR_WIN_LEFT) > 0 Then
                     ' The XAML sets WindowStartupLocation to CenterScreen, so saved Left and Top
                     ' are applied only if that attribute is changed.
                     If Me.WindowStartupLocation <> Windows.WindowStartupLocation.CenterScreen Then
-                        Me.Left = miIni.GetDouble(s, CADENA_WIN_LEFT, VALOR_WIN_LEFT)
-                        Me.Top = miIni.GetDouble(s, CADENA_WIN_TOP, VALOR_WIN_TOP)
+                        Me.Left = miIni.GetDouble(nombreSeccion, CADENA_WIN_LEFT, VALOR_WIN_LEFT)
+                        Me.Top = miIni.GetDouble(nombreSeccion, CADENA_WIN_TOP, VALOR_WIN_TOP)
                     End If
                 End If
 
-                Me.Width = miIni.GetDouble(s, CADENA_WIN_WIDTH, VALOR_WIN_WIDTH)
-                Me.Height = miIni.GetDouble(s, CADENA_WIN_HEIGHT, VALOR_WIN_HEIGHT)
-                Me.Topmost = miIni.GetBoolean(s, CADENA_WIN_TOP_MOST, False)
+                Me.Width = miIni.GetDouble(nombreSeccion, CADENA_WIN_WIDTH, VALOR_WIN_WIDTH)
+                Me.Height = miIni.GetDouble(nombreSeccion, CADENA_WIN_HEIGHT, VALOR_WIN_HEIGHT)
+                Me.Topmost = miIni.GetBoolean(nombreSeccion, CADENA_WIN_TOP_MOST, False)
 
                 ' Setting IsChecked to True raises MenuHerramientasGenerarLog_Checked, which
                 ' already copies the flag into ControlPrincipal.
-                Me.MenuHerramientasGenerarLog.IsChecked = miIni.GetBoolean(s, CADENA_SE_ESCRIBEN_FICHEROS_LOG, False)
+                Me.MenuHerramientasGenerarLog.IsChecked = miIni.GetBoolean(nombreSeccion, CADENA_SE_ESCRIBEN_FICHEROS_LOG, False)
 
                 ' This copies the flag again for the case where IsChecked did not change and no
                 ' Checked event was raised.
@@ -78,9 +78,9 @@ Public Class MainWindowMenus
 
                 ' The state is read as an integer and cast back; a missing key gives 0, which is
                 ' WindowState.Normal, and a window saved minimized reopens minimized.
-                Me.WindowState = CType(miIni.GetInt32(s, CADENA_WIN_WINDOW_STATE, System.Windows.WindowState.Normal), System.Windows.WindowState)
+                Me.WindowState = CType(miIni.GetInt32(nombreSeccion, CADENA_WIN_WINDOW_STATE, System.Windows.WindowState.Normal), System.Windows.WindowState)
                 ' A missing key gives 0, which is Visibility.Visible.
-                Me.Visibility = CType(miIni.GetInt32(s, CADENA_WIN_WINDOW_VISIBILITY, System.Windows.Visibility.Visible), System.Windows.Visibility)
+                Me.Visibility = CType(miIni.GetInt32(nombreSeccion, CADENA_WIN_WINDOW_VISIBILITY, System.Windows.Visibility.Visible), System.Windows.Visibility)
             End Using
 
         Catch ex As Exception
@@ -127,57 +127,57 @@ Public Class MainWindowMenus
 
     Private Sub GuardarDatosVentanaEnIni()
         Try
-            Dim elem As String = Path.GetFileNameWithoutExtension(System.Reflection.MethodBase.GetCurrentMethod().Module.Name)
-            Dim s As String = System.Reflection.MethodBase.GetCurrentMethod().DeclaringType.Name
+            Dim nombreFicheroSinExtension As String = Path.GetFileNameWithoutExtension(System.Reflection.MethodBase.GetCurrentMethod().Module.Name)
+            Dim nombreSeccion As String = System.Reflection.MethodBase.GetCurrentMethod().DeclaringType.Name
 
-            Using miIni As Dll_Infraestructura2024.Util.Ini.IIniFile = New Dll_Infraestructura2024.Util.Ini.IniFileXml(elem)
+            Using miIni As Dll_Infraestructura2024.Util.Ini.IIniFile = New Dll_Infraestructura2024.Util.Ini.IniFileXml(nombreFicheroSinExtension)
 
                 ' When maximized or minimized, Left, Top, Width and Height describe that state, so
                 ' the normal-size rectangle from RestoreBounds is saved instead.
                 If Me.WindowState = WindowState.Normal Then
-                    miIni.WriteValue(s, CADENA_WIN_LEFT, Me.Left)
-                    miIni.WriteValue(s, CADENA_WIN_TOP, Me.Top)
-                    miIni.WriteValue(s, CADENA_WIN_WIDTH, Me.Width)
-                    miIni.WriteValue(s, CADENA_WIN_HEIGHT, Me.Height)
+                    miIni.WriteValue(nombreSeccion, CADENA_WIN_LEFT, Me.Left)
+                    miIni.WriteValue(nombreSeccion, CADENA_WIN_TOP, Me.Top)
+                    miIni.WriteValue(nombreSeccion, CADENA_WIN_WIDTH, Me.Width)
+                    miIni.WriteValue(nombreSeccion, CADENA_WIN_HEIGHT, Me.Height)
                 Else
                     ' RestoreBounds is Rect.Empty until the window has had normal bounds, and
                     ' Rect.Empty holds infinite values; the VALOR_WIN_* defaults replace them so
                     ' no infinity is written.
                     If Double.IsPositiveInfinity(Me.RestoreBounds.Left) OrElse Double.IsNegativeInfinity(Me.RestoreBounds.Left) Then
-                        miIni.WriteValue(s, CADENA_WIN_LEFT, VALOR_WIN_LEFT)
+                        miIni.WriteValue(nombreSeccion, CADENA_WIN_LEFT, VALOR_WIN_LEFT)
                     Else
-                        miIni.WriteValue(s, CADENA_WIN_LEFT, Me.RestoreBounds.Left)
+                        miIni.WriteValue(nombreSeccion, CADENA_WIN_LEFT, Me.RestoreBounds.Left)
                     End If
 
                     If Double.IsPositiveInfinity(Me.RestoreBounds.Top) OrElse Double.IsNegativeInfinity(Me.RestoreBounds.Top) Then
-                        miIni.WriteValue(s, CADENA_WIN_TOP, VALOR_WIN_TOP)
+                        miIni.WriteValue(nombreSeccion, CADENA_WIN_TOP, VALOR_WIN_TOP)
                     Else
-                        miIni.WriteValue(s, CADENA_WIN_TOP, Me.RestoreBounds.Top)
+                        miIni.WriteValue(nombreSeccion, CADENA_WIN_TOP, Me.RestoreBounds.Top)
                     End If
 
                     If Double.IsPositiveInfinity(Me.RestoreBounds.Width) OrElse Double.IsNegativeInfinity(Me.RestoreBounds.Width) Then
-                        miIni.WriteValue(s, CADENA_WIN_WIDTH, VALOR_WIN_WIDTH)
+                        miIni.WriteValue(nombreSeccion, CADENA_WIN_WIDTH, VALOR_WIN_WIDTH)
                     Else
-                        miIni.WriteValue(s, CADENA_WIN_WIDTH, Me.RestoreBounds.Width)
+                        miIni.WriteValue(nombreSeccion, CADENA_WIN_WIDTH, Me.RestoreBounds.Width)
                     End If
 
                     If Double.IsPositiveInfinity(Me.RestoreBounds.Height) OrElse Double.IsNegativeInfinity(Me.RestoreBounds.Height) Then
-                        miIni.WriteValue(s, CADENA_WIN_HEIGHT, VALOR_WIN_HEIGHT)
+                        miIni.WriteValue(nombreSeccion, CADENA_WIN_HEIGHT, VALOR_WIN_HEIGHT)
                     Else
-                        miIni.WriteValue(s, CADENA_WIN_HEIGHT, Me.RestoreBounds.Height)
+                        miIni.WriteValue(nombreSeccion, CADENA_WIN_HEIGHT, Me.RestoreBounds.Height)
                     End If
                 End If
 
-                miIni.WriteValue(s, CADENA_WIN_TOP_MOST, Me.Topmost)
-                miIni.WriteValue(s, CADENA_SE_ESCRIBEN_FICHEROS_LOG, Me.MenuHerramientasGenerarLog.IsChecked)
+                miIni.WriteValue(nombreSeccion, CADENA_WIN_TOP_MOST, Me.Topmost)
+                miIni.WriteValue(nombreSeccion, CADENA_SE_ESCRIBEN_FICHEROS_LOG, Me.MenuHerramientasGenerarLog.IsChecked)
 
                 ' Stored as an integer so that the CType cast in LeerDatosVentanaDeIni can read it
                 ' back; both sides must keep the same enum type.
-                Dim ei As Integer = CInt(Me.WindowState)
-                miIni.WriteValue(s, CADENA_WIN_WINDOW_STATE, ei)
+                Dim estadoVentana As Integer = CInt(Me.WindowState)
+                miIni.WriteValue(nombreSeccion, CADENA_WIN_WINDOW_STATE, estadoVentana)
 
-                Dim elVisible As Integer = CInt(Me.Visibility)
-                miIni.WriteValue(s, CADENA_WIN_WINDOW_VISIBILITY, elVisible)
+                Dim visibilidadVentana As Integer = CInt(Me.Visibility)
+                miIni.WriteValue(nombreSeccion, CADENA_WIN_WINDOW_VISIBILITY, visibilidadVentana)
 
                 ' Flush runs only after every key is written; an exception above skips it.
                 miIni.Flush()

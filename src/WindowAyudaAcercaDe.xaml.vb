@@ -146,7 +146,7 @@ Public Class WindowAyudaAcercaDe
         'Nombre de la sección con el nombre de la clase para que quede único
         Dim seccion As String
         Dim nombreFicheroSinExtension As String
-        Dim value As Integer
+        Dim estadoVentana As Integer
         Dim WindowsVisibilityInt32 As Integer
 
         'Para poder colocar el fichero de inicializacion en la misma ruta que el ejecutable
@@ -198,10 +198,10 @@ Public Class WindowAyudaAcercaDe
                 ' Topmost is saved in every window state, not only in Normal.
                 iniFile.WriteValue(seccion, CADENA_WIN_TOP_MOST, Me.Topmost)
                 'Repintado de la ventana en 1º lugar dentro del Zorder
-                value = CInt(Me.WindowState)
+                estadoVentana = CInt(Me.WindowState)
                 ' A window closed while minimized is saved as Minimized and opens minimized next
                 ' time.
-                iniFile.WriteValue(seccion, CADENA_WIN_WINDOW_STATE, value)
+                iniFile.WriteValue(seccion, CADENA_WIN_WINDOW_STATE, estadoVentana)
                 'Visibilidad de la ventana
                 WindowsVisibilityInt32 = CInt(Me.Visibility)
                 iniFile.WriteValue(seccion, CADENA_WIN_WINDOW_VISIBILITY, WindowsVisibilityInt32)

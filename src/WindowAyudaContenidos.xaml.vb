@@ -93,17 +93,17 @@ Partial Public Class WindowAyudaContenidos
             seccion = Reflection.MethodBase.GetCurrentMethod().DeclaringType.Name
 
             Using f As IIniFile = New IniFileXml(nombre)
-                Dim topval As Double
+                Dim leftval As Double
                 Dim windowsstateval As Integer
                 Dim windowsvisibilityval As Integer
                 Dim tamañofuentesliderval As Integer
 
-                ' The value read here is Left, not Top. The saved position is applied only
+                ' The saved position is applied only
                 ' when Left is greater than 0, so a saved Left of 0 or less (for example, a
                 ' monitor to the left of the primary one) keeps the default placement. A
                 ' missing key gives 20, so the position is applied.
-                topval = f.GetDouble(seccion, CADENA_WIN_LEFT, VALOR_WIN_LEFT)
-                If (topval > 0) Then
+                leftval = f.GetDouble(seccion, CADENA_WIN_LEFT, VALOR_WIN_LEFT)
+                If (leftval > 0) Then
                     ' With CenterScreen startup, the saved Left and Top are never applied,
                     ' although Width and Height still are.
                     If Me.WindowStartupLocation <> WindowStartupLocation.CenterScreen Then
@@ -233,9 +233,9 @@ Partial Public Class WindowAyudaContenidos
                 windowsstateval = CType(Me.WindowState, Integer)
                 f.WriteValue(seccion, CADENA_WIN_WINDOW_STATE, windowsstateval)
 
-                Dim windowsvisivilityestateval As Integer
-                windowsvisivilityestateval = CType(Me.Visibility, Integer)
-                f.WriteValue(seccion, CADENA_WIN_WINDOW_VISIBILITY, windowsvisivilityestateval)
+                Dim windowsvisibilityval As Integer
+                windowsvisibilityval = CType(Me.Visibility, Integer)
+                f.WriteValue(seccion, CADENA_WIN_WINDOW_VISIBILITY, windowsvisibilityval)
 
                 Dim tamañofuentesliderval As Integer
                 ' The slider value is a Double, but it is read back with GetInt32. Math.Round

@@ -216,11 +216,11 @@ Public Class WindowAyudaLicencia
                 GestorIni.WriteValue(nombreSeccion, CADENA_WIN_TOP_MOST, Topmost)
 
                 ' Convertimos a Entero la posicion de windowState
-                Dim wss As Integer = Me.WindowState
-                GestorIni.WriteValue(nombreSeccion, CADENA_WIN_WINDOW_STATE, wss)
+                Dim estadoVentana As Integer = Me.WindowState
+                GestorIni.WriteValue(nombreSeccion, CADENA_WIN_WINDOW_STATE, estadoVentana)
 
-                Dim xSetVisibility As Integer = Me.Visibility
-                GestorIni.WriteValue(nombreSeccion, CADENA_WIN_WINDOW_VISIBILITY, xSetVisibility)
+                Dim visibilidadVentana As Integer = Me.Visibility
+                GestorIni.WriteValue(nombreSeccion, CADENA_WIN_WINDOW_VISIBILITY, visibilidadVentana)
 
                 ' The slider snaps to whole steps, so rounding only guards the Integer conversion.
                 ' Math.Round uses banker's rounding, so 12.5 gives 12.

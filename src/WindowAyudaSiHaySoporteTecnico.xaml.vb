@@ -108,13 +108,13 @@ Partial Public Class WindowAyudaSiHaySoporteTecnico
         Try
             ' This is the module file name without extension, for example "App.exe" gives "App".
             ' Both help dialogs pass the same name and are kept apart only by myClassName.
-            Dim nombreSeccion As String = Path.GetFileNameWithoutExtension(MethodBase.GetCurrentMethod().Module.Name)
+            Dim nombreFicheroSinExtension As String = Path.GetFileNameWithoutExtension(MethodBase.GetCurrentMethod().Module.Name)
             ' The bare class name, without namespace, is the first argument of every read and
             ' write. Renaming the class orphans the stored values.
             Dim myClassName As String = MethodBase.GetCurrentMethod().DeclaringType.Name
 
             ' The store is disposed even when a read throws, before the Catch block runs.
-            Using iniFile As IIniFile = New IniFileXml(nombreSeccion)
+            Using iniFile As IIniFile = New IniFileXml(nombreFicheroSinExtension)
 
                 ' -----------------------------------------------------------------------
                 ' Si quieren ( la pueden cargar en App.xaml a nivel de Aplication
@@ -210,10 +210,10 @@ Partial Public Class WindowAyudaSiHaySoporteTecnico
         ' -----------------------------------------------------------------------
 
         Try
-            Dim nombreSeccion As String = Path.GetFileNameWithoutExtension(MethodBase.GetCurrentMethod().Module.Name)
+            Dim nombreFicheroSinExtension As String = Path.GetFileNameWithoutExtension(MethodBase.GetCurrentMethod().Module.Name)
             Dim myClassName As String = MethodBase.GetCurrentMethod().DeclaringType.Name
 
-            Using iniFile As IIniFile = New IniFileXml(nombreSeccion)
+            Using iniFile As IIniFile = New IniFileXml(nombreFicheroSinExtension)
 
                 'guardamos la posicion y tamaño de la ventana
                 If Me.WindowState = WindowState.Normal Then

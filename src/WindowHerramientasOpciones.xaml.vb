@@ -92,10 +92,10 @@ Partial Public Class WindowHerramientasOpciones
             ' The file name is the module name without its extension, e.g. "App.dll" gives "App".
             ' The section is this class's name. Renaming the assembly or the class reads a
             ' different file or section, and values saved earlier are not found.
-            Dim NombreFuente As String = System.IO.Path.GetFileNameWithoutExtension(MethodBase.GetCurrentMethod.Module.Name)
+            Dim nombreFicheroSinExtension As String = System.IO.Path.GetFileNameWithoutExtension(MethodBase.GetCurrentMethod.Module.Name)
             Dim nombreSeccion As String = MethodBase.GetCurrentMethod.DeclaringType.Name
 
-            Using _Ini As IIniFile = New IniFileXml(NombreFuente)
+            Using _Ini As IIniFile = New IniFileXml(nombreFicheroSinExtension)
 
                 'Hay que componer
                 If _Ini.GetDouble(nombreSeccion, CADENA_WIN_LEFT, VALOR_WIN_LEFT) > 0 Then
@@ -174,11 +174,11 @@ Partial Public Class WindowHerramientasOpciones
 
         Try
 
-            Dim NombreFuente As String = System.IO.Path.GetFileNameWithoutExtension(MethodBase.GetCurrentMethod.Module.Name)
+            Dim nombreFicheroSinExtension As String = System.IO.Path.GetFileNameWithoutExtension(MethodBase.GetCurrentMethod.Module.Name)
             Dim nombreSeccion As String = MethodBase.GetCurrentMethod.DeclaringType.Name
 
 
-            Using _Ini As IIniFile = New IniFileXml(NombreFuente)
+            Using _Ini As IIniFile = New IniFileXml(nombreFicheroSinExtension)
 
                 'Hay que descomponer
                 If Me.WindowState = WindowState.Normal Then
@@ -218,16 +218,16 @@ Partial Public Class WindowHerramientasOpciones
                 _Ini.WriteValue(nombreSeccion, CADENA_WIN_TOP_MOST, Me.Topmost)
 
                 ' Estado de la ventana
-                Dim ws As Integer = Me.WindowState
+                Dim estadoVentana As Integer = Me.WindowState
                 ' The state is stored as the enum's integer, e.g. Maximized is 2. The read side
                 ' converts it back, so a window closed minimized reopens minimized.
-                _Ini.WriteValue(nombreSeccion, CADENA_WIN_WINDOW_STATE, ws)
+                _Ini.WriteValue(nombreSeccion, CADENA_WIN_WINDOW_STATE, estadoVentana)
 
                 ' Visibilitat
-                Dim v As Integer = Me.Visibility
+                Dim visibilidadVentana As Integer = Me.Visibility
                 ' Visibility is stored the same way (Visible 0, Hidden 1, Collapsed 2) and
                 ' reapplied on the next load.
-                _Ini.WriteValue(nombreSeccion, CADENA_WIN_WINDOW_VISIBILITY, v)
+                _Ini.WriteValue(nombreSeccion, CADENA_WIN_WINDOW_VISIBILITY, visibilidadVentana)
 
                 _Ini.Flush()
 
