@@ -98,12 +98,12 @@ Public Class ColeccionObsevableParaCambioDeNombreValidationRule
             End Using
         End If
 
-        Dim listaAComporbar As ColeccionFicherosParaReemplazarNombreCO
+        Dim listaAComprobar As ColeccionFicherosParaReemplazarNombreCO
 
         Try
             ' A failed conversion is caught and reported with the exception message, not
             ' rethrown.
-            listaAComporbar = CType(paramValue, ColeccionFicherosParaReemplazarNombreCO)
+            listaAComprobar = CType(paramValue, ColeccionFicherosParaReemplazarNombreCO)
         Catch ex As Exception
             Using sw As New StringWriter(paramCultureInfo)
                 sw.WriteLine("Problemas de conversión")
@@ -116,7 +116,7 @@ Public Class ColeccionObsevableParaCambioDeNombreValidationRule
             End Using
         End Try
 
-        ResultadoValidacion = DoProcessing(listaAComporbar, Nothing, Nothing)
+        ResultadoValidacion = DoProcessing(listaAComprobar, Nothing, Nothing)
         Return ResultadoValidacion
 
     End Function
@@ -209,7 +209,7 @@ Public Class ColeccionObsevableParaCambioDeNombreValidationRule
                 ' messages.
                 If ListaFicherosClonado.Count <= 20 Then
                     ' REALIZO UNA LINEAL
-                    For Each indiceUno In ListaFicherosClonado
+                    For Each elementoIndice In ListaFicherosClonado
 
                         '----
                         ' Progreso del proceso
@@ -224,13 +224,13 @@ Public Class ColeccionObsevableParaCambioDeNombreValidationRule
                             paramProgress.Report(ProcentajeEvent)
                         End If
 
-                        indiceUno.Validate()
-                        If indiceUno.IsValid = False Then
+                        elementoIndice.Validate()
+                        If elementoIndice.IsValid = False Then
                             Contadores.SumarUnoTotalRechazados()
                             ' B messages carry the entry's own ErrorContent. The number is the
                             ' rejection count at that moment, formatted to two digits.
                             listaMensajesError.Add(
-                                $"[B{Contadores.GetValorTotalRechazados():00}] PROBLEMA - [{indiceUno.ResultadoValidacion.ErrorContent.ToString()}] ")
+                                $"[B{Contadores.GetValorTotalRechazados():00}] PROBLEMA - [{elementoIndice.ResultadoValidacion.ErrorContent.ToString()}] ")
                             todosLosTestPasadosConExito = False
                         Else
                             Contadores.SumarUnoTotalAceptados()
@@ -242,7 +242,7 @@ Public Class ColeccionObsevableParaCambioDeNombreValidationRule
                     ' campoPorcentajeTareaRealizada are written from several threads.
                     ' ValorParcial can be reported out of order.
                     Parallel.ForEach(ListaFicherosClonado,
-                                     Sub(indiceUno)
+                                     Sub(elementoIndice)
                                          ' ------- Progreso del proceso
                                          Contadores.SumarUnoTotalTratados()
 
@@ -258,13 +258,13 @@ Public Class ColeccionObsevableParaCambioDeNombreValidationRule
                                          ' the lock and run concurrently.
                                          SyncLock objetoBloqueoSincronizado
                                              ' Parte de validación manual de modelos
-                                             indiceUno.Validate()
+                                             elementoIndice.Validate()
                                          End SyncLock
 
-                                         If indiceUno.IsValid = False Then
+                                         If elementoIndice.IsValid = False Then
                                              Contadores.SumarUnoTotalRechazados()
                                              listaMensajesError.Add(
-                                                 $"[B{Contadores.GetValorTotalRechazados():00}] PROBLEMA - [{indiceUno.ResultadoValidacion.ErrorContent.ToString()}] ")
+                                                 $"[B{Contadores.GetValorTotalRechazados():00}] PROBLEMA - [{elementoIndice.ResultadoValidacion.ErrorContent.ToString()}] ")
                                              todosLosTestPasadosConExito = False
                                          Else
                                              Contadores.SumarUnoTotalAceptados()
@@ -301,28 +301,28 @@ Public Class ColeccionObsevableParaCambioDeNombreValidationRule
                                 Continue For
                             End If
 
-                            Dim indiceUno = ListaFicherosClonado(i)
-                            Dim indiceDos = ListaFicherosClonado(j)
+                            Dim elementoIndice = ListaFicherosClonado(i)
+                            Dim elementoIndiceDos = ListaFicherosClonado(j)
 
                             ' Each duplicate pair is seen twice, once as (i, j) and once as
                             ' (j, i). Two entries sharing one old name add 2 rejections and 4
                             ' messages. The E, C and D counts in the report therefore run
                             ' ahead of the number of distinct clashes.
-                            If UtilFichero.Equals(indiceUno.FicheroViejoFI, indiceDos.FicheroViejoFI) Then
+                            If UtilFichero.Equals(elementoIndice.FicheroViejoFI, elementoIndiceDos.FicheroViejoFI) Then
                                 Contadores.SumarUnoTotalRechazados()
                                 todosLosTestPasadosConExito = False
 
-                                indiceUno.SemaforoPuedoCambiarElNombre = False
-                                indiceDos.SemaforoPuedoCambiarElNombre = False
+                                elementoIndice.SemaforoPuedoCambiarElNombre = False
+                                elementoIndiceDos.SemaforoPuedoCambiarElNombre = False
 
 
                                 listaMensajesError.Add(
                                     $"[C{Contadores.GetValorTotalRechazados():00}] PROBLEMA: En la lista de Ficheros (Viejos) hay nombres duplicados")
                                 listaMensajesError.Add(
-                                    $"[C{Contadores.GetValorTotalRechazados():00}] [{indiceUno.FicheroViejoFI.FullName}]  DUPLICADO  [{indiceDos.FicheroViejoFI.FullName}]")
+                                    $"[C{Contadores.GetValorTotalRechazados():00}] [{elementoIndice.FicheroViejoFI.FullName}]  DUPLICADO  [{elementoIndiceDos.FicheroViejoFI.FullName}]")
 
-                                indiceUno.SemaforoPuedoCambiarElNombre = False
-                                indiceDos.SemaforoPuedoCambiarElNombre = False
+                                elementoIndice.SemaforoPuedoCambiarElNombre = False
+                                elementoIndiceDos.SemaforoPuedoCambiarElNombre = False
                             Else
                                 Contadores.SumarUnoTotalAceptados()
                             End If
@@ -409,19 +409,19 @@ Public Class ColeccionObsevableParaCambioDeNombreValidationRule
                             paramProgress.Report(ProcentajeEvent)
                         End If
 
-                        Dim indiceUno = ListaFicherosClonado(i)
+                        Dim elementoIndice = ListaFicherosClonado(i)
 
                         For j As Integer = 0 To ListaFicherosClonado.Count - 1
                             If i = j Then
                                 Continue For
                             End If
 
-                            Dim indiceDos = ListaFicherosClonado(j)
+                            Dim elementoIndiceDos = ListaFicherosClonado(j)
 
                             ' Same double counting as the old-name pass: with three entries
                             ' sharing one new name, every ordered pair matches, so rejections
                             ' rise by 6.
-                            If UtilFichero.Equals(indiceUno.FicheroNuevoFI, indiceDos.FicheroNuevoFI) Then
+                            If UtilFichero.Equals(elementoIndice.FicheroNuevoFI, elementoIndiceDos.FicheroNuevoFI) Then
                                 ' -- Progreso del proceso
                                 Contadores.SumarUnoTotalRechazados()
 
@@ -429,11 +429,11 @@ Public Class ColeccionObsevableParaCambioDeNombreValidationRule
                                     $"[D{Contadores.GetValorTotalRechazados():00}] PROBLEMA: En la lista de Ficheros (nuevos) hay nombres duplicados")
 
                                 listaMensajesError.Add(
-                                    $"[D{Contadores.GetValorTotalRechazados():00}] [{indiceUno.FicheroNuevoFI.FullName}]  DUPLICADO  [{indiceDos.FicheroNuevoFI.FullName}]")
+                                    $"[D{Contadores.GetValorTotalRechazados():00}] [{elementoIndice.FicheroNuevoFI.FullName}]  DUPLICADO  [{elementoIndiceDos.FicheroNuevoFI.FullName}]")
 
                                 todosLosTestPasadosConExito = False
-                                indiceUno.SemaforoPuedoCambiarElNombre = False
-                                indiceDos.SemaforoPuedoCambiarElNombre = False
+                                elementoIndice.SemaforoPuedoCambiarElNombre = False
+                                elementoIndiceDos.SemaforoPuedoCambiarElNombre = False
 
                             Else
                                 ' -- Progreso del proceso
@@ -515,30 +515,30 @@ Public Class ColeccionObsevableParaCambioDeNombreValidationRule
                             paramProgress.Report(ProcentajeEvent)
                         End If
 
-                        Dim indiceUno = ListaFicherosClonado(i)
+                        Dim elementoIndice = ListaFicherosClonado(i)
 
                         For j As Integer = 0 To ListaFicherosClonado.Count - 1
                             If i = j Then
                                 Continue For
                             End If
-                            Dim indiceDos = ListaFicherosClonado(j)
+                            Dim elementoIndiceDos = ListaFicherosClonado(j)
 
                             ' Like the other passes, an entry is not compared with itself. The
                             ' pair is tried in both directions, so one old name used as another
                             ' entry's new name adds 1 rejection from that side only.
-                            If UtilFichero.Equals(indiceUno.FicheroViejoFI, indiceDos.FicheroNuevoFI) Then
+                            If UtilFichero.Equals(elementoIndice.FicheroViejoFI, elementoIndiceDos.FicheroNuevoFI) Then
                                 Contadores.SumarUnoTotalRechazados()
                                 todosLosTestPasadosConExito = False
 
-                                indiceUno.SemaforoPuedoCambiarElNombre = False
-                                indiceDos.SemaforoPuedoCambiarElNombre = False
+                                elementoIndice.SemaforoPuedoCambiarElNombre = False
+                                elementoIndiceDos.SemaforoPuedoCambiarElNombre = False
 
 
                                 listaMensajesError.Add(
                                     $"[E{Contadores.GetValorTotalRechazados():00}] PROBLEMA: Hay Ficheros nuevos y viejos con el mismo nombre ")
 
                                 listaMensajesError.Add(
-                                    $"[E{Contadores.GetValorTotalRechazados():00}] [{indiceUno.FicheroNuevoFI.FullName}]  DUPLICADO  [{indiceDos.FicheroNuevoFI.FullName}]")
+                                    $"[E{Contadores.GetValorTotalRechazados():00}] [{elementoIndice.FicheroNuevoFI.FullName}]  DUPLICADO  [{elementoIndiceDos.FicheroNuevoFI.FullName}]")
                             Else
                                 Contadores.SumarUnoTotalAceptados()
                             End If

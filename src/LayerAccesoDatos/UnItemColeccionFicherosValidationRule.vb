@@ -73,10 +73,10 @@ Friend Class UnItemColeccionFicherosValidationRule
     ''' </summary>
     Public Overrides Function Validate(paramValue As Object, paramCultureInfo As Globalization.CultureInfo) As ValidationResult
         'Revision por si pudiera haber problemas inesperados. RARA Avivs
-        Dim ResultadodeValidatoin As ValidationResult
+        Dim ResultadoDeValidacion As ValidationResult
         ' This starting failing result is replaced on every path through the Try and the Catch, so
         ' it is returned only if no path assigns a new one.
-        ResultadodeValidatoin = New ValidationResult(False, "Proceso [Validate] no ejecutado")
+        ResultadoDeValidacion = New ValidationResult(False, "Proceso [Validate] no ejecutado")
 
 
         'Validacion de parametros..
@@ -267,7 +267,7 @@ Friend Class UnItemColeccionFicherosValidationRule
                     sw.Flush()
                     TextoGuardadoDeListaErrores = sw.ToString
                 End Using
-                ResultadodeValidatoin = New ValidationResult(False, TextoGuardadoDeListaErrores)
+                ResultadoDeValidacion = New ValidationResult(False, TextoGuardadoDeListaErrores)
 
             Else
                 Using sw = New IO.StringWriter(Globalization.CultureInfo.CurrentCulture)
@@ -280,7 +280,7 @@ Friend Class UnItemColeccionFicherosValidationRule
                     sw.Flush()
                     TextoGuardadoDeListaErrores = sw.ToString
                 End Using
-                ResultadodeValidatoin = New ValidationResult(True, TextoGuardadoDeListaErrores)
+                ResultadoDeValidacion = New ValidationResult(True, TextoGuardadoDeListaErrores)
 
             End If
 
@@ -401,17 +401,17 @@ Friend Class UnItemColeccionFicherosValidationRule
 
             ' An unexpected error always produces an invalid result whose content is the full log
             ' text.
-            ResultadodeValidatoin = New ValidationResult(False, miniLog)
+            ResultadoDeValidacion = New ValidationResult(False, miniLog)
 
             '-------------------------------------
         End Try
 
         ' The result is stored as well as returned, so IsValid and ResultadoValidacion reflect
         ' only the most recent call.
-        ResultadoValidacion = ResultadodeValidatoin
+        ResultadoValidacion = ResultadoDeValidacion
 
         'Devuelve el resultado del proceso de validación
-        Return ResultadodeValidatoin
+        Return ResultadoDeValidacion
     End Function
 
 #End Region
