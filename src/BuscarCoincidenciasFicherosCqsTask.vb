@@ -83,8 +83,8 @@ Public Class BuscarCoincidenciasFicherosCqsTask
         Log.WriteEntry("Reemplazar por [{0}]", reemplazar)
         Log.WriteEntry("----")
 
-        Dim ctx As Dll_Infraestructura2024.Util.Numeros.DiccionarioContadores = Dll_Infraestructura2024.Util.Numeros.DiccionarioContadores.CreateNew
-        ctx.ValorEntradaNombreDeEsteContador = System.Reflection.MethodBase.GetCurrentMethod().DeclaringType.Name
+        Dim ContadorResultados As Dll_Infraestructura2024.Util.Numeros.DiccionarioContadores = Dll_Infraestructura2024.Util.Numeros.DiccionarioContadores.CreateNew
+        ContadorResultados.ValorEntradaNombreDeEsteContador = System.Reflection.MethodBase.GetCurrentMethod().DeclaringType.Name
         Dim resultadoFinal As New ValidationResult(False, "Tarea no iniciada")
         Dim estadoFinal As TaskStatus = TaskStatus.Faulted
 
@@ -102,15 +102,15 @@ Public Class BuscarCoincidenciasFicherosCqsTask
 
             For Each ficheroViejo As FileInfo In Me.ValorEntradaColeccionFicherosOriginales
                 MyBase.TokenCancelacion.ThrowIfCancellationRequested()
-                ctx.SumarUnoTotalTratados()
+                ContadorResultados.SumarUnoTotalTratados()
 
                 If expresion.IsMatch(ficheroViejo.Name) Then
-                    ctx.SumarUnoTotalAceptados()
+                    ContadorResultados.SumarUnoTotalAceptados()
                     Dim ficheroNuevo As New FileInfo(Path.Combine(ficheroViejo.DirectoryName, expresion.Replace(ficheroViejo.Name, reemplazar)))
                     Me.ValorSalidaColeccionParaRenombrar.Add(UnItemColeccionFicheros.Create(ficheroViejo, ficheroNuevo))
                     Log.WriteEntry("[{0}] -> [{1}]", ficheroViejo.Name, ficheroNuevo.Name)
                 Else
-                    ctx.SumarUnoTotalRechazados()
+                    ContadorResultados.SumarUnoTotalRechazados()
                 End If
 
                 Me.campoPorcentajeTareaRealizada += 1
@@ -140,9 +140,9 @@ Public Class BuscarCoincidenciasFicherosCqsTask
             Log.WriteEntry(resultadoFinal.ErrorContent.ToString)
             Log.WriteEntry(String.Format("TaskStatus..: [{0}] ", estadoFinal.ToString))
             Log.WriteEntry("/Eof - proceso")
-            Log.WriteEntry(ctx.ToInforme)
+            Log.WriteEntry(ContadorResultados.ToInforme)
             Log.Close()
-            ctx.Dispose()
+            ContadorResultados.Dispose()
             MyBase.IsBusy = False
             ' The result is in place before the final status, which is what the control waits for.
             MyBase.ResultadoValidacion = resultadoFinal

@@ -78,7 +78,7 @@ Public Class BuscarColisionesDeNombresFicherosCqsTask
         Log.WriteEntry("----")
 
 
-        Dim ctx As Dll_Infraestructura2024.Util.Numeros.DiccionarioContadores = Dll_Infraestructura2024.Util.Numeros.DiccionarioContadores.CreateNew
+        Dim ContadorResultados As Dll_Infraestructura2024.Util.Numeros.DiccionarioContadores = Dll_Infraestructura2024.Util.Numeros.DiccionarioContadores.CreateNew
 
         Dim resultadoFinalParaElResultado As New System.Windows.Controls.ValidationResult(False, "Tarea no iniciada")
 
@@ -141,9 +141,9 @@ Public Class BuscarColisionesDeNombresFicherosCqsTask
             ' The counter report has to be written before Close, which ends the log.
             Log.WriteEntry("/Eof - proceso")
             MyBase.IsBusy = False
-            Log.WriteEntry(ctx.ToInforme)
+            Log.WriteEntry(ContadorResultados.ToInforme)
             Log.Close()
-            ctx.Dispose()
+            ContadorResultados.Dispose()
             MyBase.ResultadoValidacion = resultadoFinalParaElResultado
 
         End Try
@@ -182,9 +182,9 @@ Public Class BuscarColisionesDeNombresFicherosCqsTask
     Public Sub ExecuteTrabajo() Implements Dll_Infraestructura2024.Util.Interfaces.ICommandSencilla.ExecuteTrabajo
         If Me.CanExecute = False Then
             ' Unlike a direct call to BusquedaDeColisionesDeNombres, this path ends in an
-            ' exception. AuxDisparararErrorExecute reads the message set here.
+            ' exception. AuxDispararErrorExecute reads the message set here.
             MyBase.ResultadoValidacion = New System.Windows.Controls.ValidationResult(False, "la coleccion tiene un error, o es NULL, o esta vacia (Empty)")
-            Me.AuxDisparararErrorExecute()
+            Me.AuxDispararErrorExecute()
         Else
             Me.BusquedaDeColisionesDeNombres()
         End If
@@ -194,7 +194,7 @@ Public Class BuscarColisionesDeNombresFicherosCqsTask
     ''' It writes the message to the application log, shows it in Notepad and then throws an
     ''' ArgumentException, so callers of ExecuteTrabajo must handle that.
     ''' </summary>
-    Private Sub AuxDisparararErrorExecute()
+    Private Sub AuxDispararErrorExecute()
         Dim textoError As String = (MyBase.ResultadoValidacion.ErrorContent).ToString
         Using log1 As New LogAplicacion2020(System.Reflection.MethodBase.GetCurrentMethod().Module.Name)
             log1.WriteEntryError(textoError)

@@ -327,14 +327,14 @@ Public Class CargaFicherosDelDirectorioCQSTask
 
     Public Sub ExecuteTrabajo() Implements ICommandSencilla.ExecuteTrabajo
         If Not Me.CanExecute Then
-            Call Me.AuxDisparararErrorExecute()
+            Call Me.AuxDispararErrorExecute()
             Exit Sub
         End If
 
         Me.Refresh()
 
     End Sub
-    Private Sub AuxDisparararErrorExecute()
+    Private Sub AuxDispararErrorExecute()
         ' This relies on ResultadoValidacion already holding the failure text, which only Validate
         ' or a previous run sets.
         Dim errorTexto As String = Me.ResultadoValidacion.ErrorContent.ToString

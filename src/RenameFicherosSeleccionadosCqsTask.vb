@@ -91,15 +91,15 @@ Public Class RenameFicherosSeleccionadosCqsTask
     ''' it is not free of side effects.
     ''' </summary>
     Public Function CanExecute() As Boolean Implements ICommandSencilla.CanExecute
-        Dim campo As Boolean = True
-        If Me.ValorEntradaColeccionFicherosParaReemplazarNombre Is Nothing OrElse Me.ValorEntradaColeccionFicherosParaReemplazarNombre.Count = 0 Then campo = False
+        Dim resultado As Boolean = True
+        If Me.ValorEntradaColeccionFicherosParaReemplazarNombre Is Nothing OrElse Me.ValorEntradaColeccionFicherosParaReemplazarNombre.Count = 0 Then resultado = False
 
-        If campo <> Me.campoCanExecuteAnterior Then
-            Me.campoCanExecuteAnterior = campo
+        If resultado <> Me.campoCanExecuteAnterior Then
+            Me.campoCanExecuteAnterior = resultado
             RaiseEvent CanExecuteChanged(Me, New EventArgs)
         End If
 
-        Return campo
+        Return resultado
     End Function
 #End Region
 
@@ -133,7 +133,7 @@ Public Class RenameFicherosSeleccionadosCqsTask
     ''' sin haberse llamado previamente a la funcion CanExecute()
     '''
     ''' </summary>
-    Private Sub AuxDisparararErrorExecute()
+    Private Sub AuxDispararErrorExecute()
         ' Provoco una excepcion porque si ahora me llaman a mi ExecuteTrabajo
         ' directamente sin haber ya pasado por mi anterior funcion CanExecute()
         Dim mensaje As String = Me.ResultadoValidacion.ErrorContent.ToString()
