@@ -13,9 +13,9 @@ Partial Public Class Uc_BuscarReemplazarNombresFicheros
     ''' A routed event can be registered only once per name and owner type; a second registration
     ''' throws. Bubble lets any ancestor, such as the host window, handle these events by name.
     ''' </summary>
-    Private Shared ReadOnly ZBotonAceptarPulsadoEventArgs As RoutedEvent = EventManager.RegisterRoutedEvent("ZBotonAceptarPulsado", RoutingStrategy.Bubble, GetType(RoutedEventHandler), GetType(Uc_BuscarReemplazarNombresFicheros))
-    Private Shared ReadOnly ZBotonCancelarPulsadoEventArgs As RoutedEvent = EventManager.RegisterRoutedEvent("ZBotonCancelarPulsado", RoutingStrategy.Bubble, GetType(RoutedEventHandler), GetType(Uc_BuscarReemplazarNombresFicheros))
-    Private Shared ReadOnly ZBotonClosePulsadoEventArgs As RoutedEvent = EventManager.RegisterRoutedEvent("ZBotonClosePulsado", RoutingStrategy.Bubble, GetType(RoutedEventHandler), GetType(Uc_BuscarReemplazarNombresFicheros))
+    Private Shared ReadOnly ZBotonAceptarPulsadoEvent As RoutedEvent = EventManager.RegisterRoutedEvent("ZBotonAceptarPulsado", RoutingStrategy.Bubble, GetType(RoutedEventHandler), GetType(Uc_BuscarReemplazarNombresFicheros))
+    Private Shared ReadOnly ZBotonCancelarPulsadoEvent As RoutedEvent = EventManager.RegisterRoutedEvent("ZBotonCancelarPulsado", RoutingStrategy.Bubble, GetType(RoutedEventHandler), GetType(Uc_BuscarReemplazarNombresFicheros))
+    Private Shared ReadOnly ZBotonClosePulsadoEvent As RoutedEvent = EventManager.RegisterRoutedEvent("ZBotonClosePulsado", RoutingStrategy.Bubble, GetType(RoutedEventHandler), GetType(Uc_BuscarReemplazarNombresFicheros))
 
     ''' <summary>
     ''' Subscriptions go into WPF's routed-event store instead of a delegate field. Raising is done
@@ -23,47 +23,47 @@ Partial Public Class Uc_BuscarReemplazarNombresFicheros
     ''' </summary>
     Public Custom Event ZBotonAceptarPulsado As RoutedEventHandler
         AddHandler(value As RoutedEventHandler)
-            MyBase.AddHandler(ZBotonAceptarPulsadoEventArgs, value)
+            MyBase.AddHandler(ZBotonAceptarPulsadoEvent, value)
         End AddHandler
         RemoveHandler(value As RoutedEventHandler)
-            MyBase.RemoveHandler(ZBotonAceptarPulsadoEventArgs, value)
+            MyBase.RemoveHandler(ZBotonAceptarPulsadoEvent, value)
         End RemoveHandler
         RaiseEvent(sender As Object, e As EventArgs)
         End RaiseEvent
     End Event
 
     Protected Sub ZOnBotonAceptarPulsado()
-        MyBase.RaiseEvent(New RoutedEventArgs(ZBotonAceptarPulsadoEventArgs))
+        MyBase.RaiseEvent(New RoutedEventArgs(ZBotonAceptarPulsadoEvent))
     End Sub
 
     Public Custom Event ZBotonCancelarPulsado As RoutedEventHandler
         AddHandler(value As RoutedEventHandler)
-            MyBase.AddHandler(ZBotonCancelarPulsadoEventArgs, value)
+            MyBase.AddHandler(ZBotonCancelarPulsadoEvent, value)
         End AddHandler
         RemoveHandler(value As RoutedEventHandler)
-            MyBase.RemoveHandler(ZBotonCancelarPulsadoEventArgs, value)
+            MyBase.RemoveHandler(ZBotonCancelarPulsadoEvent, value)
         End RemoveHandler
         RaiseEvent(sender As Object, e As EventArgs)
         End RaiseEvent
     End Event
 
     Protected Sub ZOnBotonCancelarPulsado()
-        MyBase.RaiseEvent(New RoutedEventArgs(ZBotonCancelarPulsadoEventArgs))
+        MyBase.RaiseEvent(New RoutedEventArgs(ZBotonCancelarPulsadoEvent))
     End Sub
 
     Public Custom Event ZBotonClosePulsado As RoutedEventHandler
         AddHandler(value As RoutedEventHandler)
-            MyBase.AddHandler(ZBotonClosePulsadoEventArgs, value)
+            MyBase.AddHandler(ZBotonClosePulsadoEvent, value)
         End AddHandler
         RemoveHandler(value As RoutedEventHandler)
-            MyBase.RemoveHandler(ZBotonClosePulsadoEventArgs, value)
+            MyBase.RemoveHandler(ZBotonClosePulsadoEvent, value)
         End RemoveHandler
         RaiseEvent(sender As Object, e As EventArgs)
         End RaiseEvent
     End Event
 
     Protected Sub ZOnBotonClosePulsado()
-        MyBase.RaiseEvent(New RoutedEventArgs(ZBotonClosePulsadoEventArgs))
+        MyBase.RaiseEvent(New RoutedEventArgs(ZBotonClosePulsadoEvent))
     End Sub
 
 #End Region
@@ -382,16 +382,16 @@ Partial Public Class Uc_BuscarReemplazarNombresFicheros
         If TextBoxTextoBuscar.ZText Is Nothing Then Exit Sub
         If TextBoxTextoBuscar.ZText.Length = 0 Then Exit Sub
 
-        Dim CheckFuncionValidadoraDatosControl1 As ValidationResult
-        CheckFuncionValidadoraDatosControl1 = AccionFuncionValidadoraDatosControl()
+        Dim CheckFuncionValidadoraDatosControl As ValidationResult
+        CheckFuncionValidadoraDatosControl = AccionFuncionValidadoraDatosControl()
 
-        If CheckFuncionValidadoraDatosControl1.ErrorContent Is Nothing Then
+        If CheckFuncionValidadoraDatosControl.ErrorContent Is Nothing Then
             ControlTextBoxInformesDelProceso.ZTextoInformes = "No hay descripcion"
         Else
-            If String.IsNullOrWhiteSpace(CheckFuncionValidadoraDatosControl1.ErrorContent.ToString) Then
+            If String.IsNullOrWhiteSpace(CheckFuncionValidadoraDatosControl.ErrorContent.ToString) Then
                 ControlTextBoxInformesDelProceso.ZTextoInformes = "No hay descripcion"
             Else
-                ControlTextBoxInformesDelProceso.ZTextoInformes = CheckFuncionValidadoraDatosControl1.ErrorContent.ToString
+                ControlTextBoxInformesDelProceso.ZTextoInformes = CheckFuncionValidadoraDatosControl.ErrorContent.ToString
             End If
         End If
 
@@ -417,16 +417,16 @@ Partial Public Class Uc_BuscarReemplazarNombresFicheros
         If TextBoxReemplazarPor.ZText Is Nothing Then Exit Sub
         If TextBoxReemplazarPor.ZText.Length = 0 Then Exit Sub
 
-        Dim CheckFuncionValidadoraDatosControl1 As ValidationResult
-        CheckFuncionValidadoraDatosControl1 = AccionFuncionValidadoraDatosControl()
+        Dim CheckFuncionValidadoraDatosControl As ValidationResult
+        CheckFuncionValidadoraDatosControl = AccionFuncionValidadoraDatosControl()
 
-        If CheckFuncionValidadoraDatosControl1.ErrorContent Is Nothing Then
+        If CheckFuncionValidadoraDatosControl.ErrorContent Is Nothing Then
             ControlTextBoxInformesDelProceso.ZTextoInformes = "No hay descripcion"
         Else
-            If String.IsNullOrWhiteSpace(CheckFuncionValidadoraDatosControl1.ErrorContent.ToString) Then
+            If String.IsNullOrWhiteSpace(CheckFuncionValidadoraDatosControl.ErrorContent.ToString) Then
                 ControlTextBoxInformesDelProceso.ZTextoInformes = "No hay descripcion"
             Else
-                ControlTextBoxInformesDelProceso.ZTextoInformes = CheckFuncionValidadoraDatosControl1.ErrorContent.ToString
+                ControlTextBoxInformesDelProceso.ZTextoInformes = CheckFuncionValidadoraDatosControl.ErrorContent.ToString
             End If
         End If
 
@@ -1584,7 +1584,6 @@ Partial Public Class Uc_BuscarReemplazarNombresFicheros
         Me.SemaforoScrollChanged = True
 
         Dim sourceListView = CType(sender, ListView)
-        Dim UnItemReemplazaNombre As UnItemColeccionFicheros = CType(sourceListView.SelectedItem, UnItemColeccionFicheros)
 
         Me.ListViewListaFicherosOriginales.SelectedItem = sourceListView.SelectedItem
 
